@@ -1,0 +1,69 @@
+Partial Class mainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents mnuFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuNew As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOpen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuImportFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuExitNoSave As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lvMovies As System.Windows.Forms.ListView
+    Friend WithEvents tabControl As System.Windows.Forms.TabControl
+    Friend WithEvents tabInfo As System.Windows.Forms.TabPage
+    Friend WithEvents tabVideo As System.Windows.Forms.TabPage
+    Friend WithEvents tbRating As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents tbGenre As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents tbArtists As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents tbDate As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents tbTitle As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblCoverDimensions As System.Windows.Forms.Label
+    Friend WithEvents btnEnlarge As System.Windows.Forms.Button
+    Friend WithEvents pbCover As System.Windows.Forms.PictureBox
+    Friend WithEvents tabChapters As System.Windows.Forms.TabPage
+    Friend WithEvents tbLongDescription As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents tbShortDescription As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents tbKind As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents tbTVNetwork As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents tbEpisode As System.Windows.Forms.TextBox
+    Friend WithEvents lblEpisodes As System.Windows.Forms.Label
+    Friend WithEvents tbEpisodeID As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents tbSeason As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents tbShow As System.Windows.Forms.TextBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents tbScreenWriter As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents tbCast As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents tbProducer As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents tbDirector As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents dgvChapters As System.Windows.Forms.DataGridView
+    Friend WithEvents mnuSearch As ToolStripMenuItem
+    Friend WithEvents mnuSave As ToolStripMenuItem
+    Friend WithEvents mnuExport As ToolStripMenuItem
+    Friend WithEvents mnuImportFolder As ToolStripMenuItem
+    Friend WithEvents cmuMovies As ContextMenuStrip
+    Friend WithEvents cmnuWatched As ToolStripMenuItem
+    Friend WithEvents cmnuDontWatch As ToolStripMenuItem
+    Friend WithEvents cmnuWatchSoon As ToolStripMenuItem
+    Friend WithEvents cmnuOpt1 As ToolStripMenuItem
+    Friend WithEvents cmnuNew As ToolStripMenuItem
+    Friend WithEvents mnuPrint As ToolStripMenuItem
+    Friend WithEvents mnuPrintPreview As ToolStripMenuItem
+
+
+End Class
