@@ -104,7 +104,7 @@ Partial Public Class APData
         ' then becomes the trailing byte that the next append overwrites.
         bw.Seek(-1, IO.SeekOrigin.[End])
         Write(bw)
-        bw.Write(FieldNumber.endOfRecord)
+        bw.Write(FieldNumber.EndOfFile)
       Catch ex0 As ObjectDisposedException
         Return
       End Try
@@ -136,13 +136,13 @@ Partial Public Class APData
         FieldWrite(bw, Rating, FieldNumber.rating)
         FieldWrite(bw, Genre, FieldNumber.genre)
         FieldWrite(bw, TVShow, FieldNumber.tvShow)
-        FieldWrite(bw, TVSeason, FieldNumber.season)
-        FieldWrite(bw, TVEpisodeID, FieldNumber.episodeID)
+        FieldWrite(bw, TVSeason, FieldNumber.TVSeason)
+        FieldWrite(bw, TVEpisodeID, FieldNumber.TVEpisodeID)
         If VirtualTVShow Then
           ' Virtual TV show entries always store episode 0, whatever TVEpisode holds.
-          FieldWrite(bw, 0, FieldNumber.episode)
+          FieldWrite(bw, 0, FieldNumber.TVEpisode)
         Else
-          FieldWrite(bw, TVEpisode, FieldNumber.episode)
+          FieldWrite(bw, TVEpisode, FieldNumber.TVEpisode)
         End If
         FieldWrite(bw, TVNetwork, FieldNumber.tvNetwork)
         FieldWrite(bw, ShortDescription, FieldNumber.shortDescription)
@@ -150,7 +150,7 @@ Partial Public Class APData
         FieldWrite(bw, HD, FieldNumber.hd)
         FieldWrite(bw, CNID, FieldNumber.cnid)
         If Chapters IsNot Nothing Then
-          bw.Write(FieldNumber.chapterData)
+          bw.Write(FieldNumber.Chapters)
           ' The chapter layout is the count, then for each chapter: number, title, hours,
           ' minutes and seconds. Milliseconds are dropped, so 0:01:30.750 is stored as 0, 1, 30.
           bw.Write(Chapters.Length)
@@ -171,16 +171,65 @@ Partial Public Class APData
           bw.Write(buffer.Length)
           bw.Write(buffer, 0, buffer.Length)
         End If
-        FieldWrite(bw, flags, FieldNumber.apFlags)
+        FieldWrite(bw, flags, FieldNumber.Flags)
         FieldWrite(bw, Filename, FieldNumber.filename)
         ' Duration is stored as total seconds, for example 1:30 becomes 90.0.
         FieldWrite(bw, duration.TotalSeconds, FieldNumber.duration)
-        bw.Write(FieldNumber.endOfRecord)
+        bw.Write(FieldNumber.EndOfFile)
       End SyncLock
     Catch ex As Exception
       LogError("Error writing database entry " & Title & ".  Error = " & ex.Message)
     End Try
   End Sub
+
+  Friend Function FieldRead(ByVal br As IO.BinaryReader, ByVal fullRead As Boolean) As Boolean
+    ' Reads one field as Write wrote it: the field number, then its value.
+    If br.BaseStream.Position >= br.BaseStream.Length Then Return False
+    Select Case CType(br.ReadByte(), FieldNumber)
+      Case FieldNumber.Title : Title = br.ReadString()
+      Case FieldNumber.Kind : Kind = br.ReadString()
+      Case FieldNumber.Director : Director = br.ReadString()
+      Case FieldNumber.Producer : Producer = br.ReadString()
+      Case FieldNumber.Screenwriter : Screenwriter = br.ReadString()
+      Case FieldNumber.Actors : Actors = br.ReadString()
+      Case FieldNumber.Cast : Cast = br.ReadString()
+      Case FieldNumber.MovieDate : MovieDate = br.ReadString()
+      Case FieldNumber.Rating : Rating = br.ReadString()
+      Case FieldNumber.Genre : Genre = br.ReadString()
+      Case FieldNumber.TVShow : TVShow = br.ReadString()
+      Case FieldNumber.TVSeason : TVSeason = br.ReadInt32()
+      Case FieldNumber.TVEpisodeID : TVEpisodeID = br.ReadString()
+      Case FieldNumber.TVEpisode : TVEpisode = br.ReadInt32()
+      Case FieldNumber.TVNetwork : TVNetwork = br.ReadString()
+      Case FieldNumber.ShortDescription : ShortDescription = br.ReadString()
+      Case FieldNumber.LongDescription : LongDescription = br.ReadString()
+      Case FieldNumber.HD : HD = br.ReadBoolean()
+      Case FieldNumber.CNID : CNID = br.ReadInt32()
+      Case FieldNumber.Flags : flags = br.ReadByte()
+      Case FieldNumber.Filename : Filename = br.ReadString()
+      Case FieldNumber.Duration : duration = TimeSpan.FromSeconds(br.ReadDouble())
+      Case FieldNumber.Chapters
+        Dim count As Integer = br.ReadInt32()
+        Dim chs(count - 1) As chapterData
+        For i As Integer = 0 To count - 1
+          chs(i).number = br.ReadInt32()
+          chs(i).title = br.ReadString()
+          chs(i).duration = New TimeSpan(br.ReadInt32(), br.ReadInt32(), br.ReadInt32())
+        Next
+        Chapters = chs
+      Case FieldNumber.Cover
+        Dim length As Integer = br.ReadInt32()
+        If fullRead Then
+          Cover = New Bitmap(New IO.MemoryStream(br.ReadBytes(length)))
+        Else
+          br.BaseStream.Seek(length, IO.SeekOrigin.Current)
+        End If
+      Case Else
+        ' EndOfFile ends the record.
+        Return False
+    End Select
+    Return True
+  End Function
 
   Friend Sub FieldWrite(ByVal bw As IO.BinaryWriter, ByVal s As String, ByVal fn As FieldNumber)
     ' Null or empty strings write nothing, not even the field number. Numeric and flag fields

@@ -1696,7 +1696,7 @@ Module [Global]
             If MLDroid Then theForm.mnuMLDroid.Visible = True
         End If
 
-        TempStr = GetSetting(sectionName, "MLDroidFileName")
+        TempStr = GetSetting(sectionName, "MLDroidFilename")
         If TempStr <> "" Then MLDroidFileName = TempStr
 
         TempStr = GetSetting(sectionName, "SortList")
@@ -1715,7 +1715,7 @@ Module [Global]
             updateiTunes = CBool(TempStr)
         End If
 
-        TempStr = GetSetting(sectionName, "AutoiTunes")
+        TempStr = GetSetting(sectionName, "AutoITunes")
         If TempStr <> "" Then
             autoITunes = CBool(TempStr)
         End If
@@ -2833,7 +2833,7 @@ Module [Global]
 #Region "Safe UTF-8 Getbytes"
     Friend Function SafeUTF8GetBytes(ByVal s As String) As Byte()
         If s Is Nothing Then Return Nothing
-        Return System.Text.Encoding.UTF8.GetBytes(s)
+        Return System.Text.Encoding.UTF8.GetBytes(s & ChrW(0))
     End Function
 #End Region
 

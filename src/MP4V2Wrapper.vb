@@ -384,6 +384,27 @@ Module MP4V2Wrapper
     End Function
 
     ''' <summary>
+    ''' The chapters of an open file, numbered from 1, each with its title and duration; Nothing
+    ''' when it has none. VBMP4GetChapterData gives a line for each chapter: its duration in the
+    ''' time scale's units, a tab, then its title.
+    ''' </summary>
+    Friend Function GetChapterData(file As IntPtr) As VBChapterData()
+        Dim ci As New VBChapterInfo
+        VBMP4GetChapterInfo(file, ci)
+        If ci.numSamples <= 0 OrElse ci.timeScale <= 0 Then Return Nothing
+
+        Dim lines() As String = VBMP4GetChapterData(file).Split(ControlChars.Lf)
+        Dim chapters(ci.numSamples - 1) As VBChapterData
+        For i As Integer = 0 To ci.numSamples - 1
+            Dim fields() As String = lines(i).Split(New Char() {ControlChars.Tab}, 2)
+            chapters(i).number = i + 1
+            chapters(i).duration = TimeSpan.FromSeconds(Long.Parse(fields(0)) / ci.timeScale)
+            chapters(i).title = fields(1)
+        Next
+        Return chapters
+    End Function
+
+    ''' <summary>
     ''' ci and dur are parallel arrays that need at least numChaps entries each. Each string goes
     ''' across as an ANSI pointer, and each Long as a 64-bit value.
     ''' </summary>

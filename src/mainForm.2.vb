@@ -156,7 +156,11 @@ Partial Public Class mainForm
 
         [Global].machineName = System.Environment.MachineName
         ' GetShares gets the bare machine name. The "\\" prefix is added only after that call.
-        GetShares([Global].machineName)
+        Try
+            GetShares([Global].machineName)
+        Catch ex As Exception
+            LogStatus("Could not read the shares of " & [Global].machineName & ".  Error = " & ex.Message)
+        End Try
         [Global].machineName = "\\" & [Global].machineName
         backupPath = GetSetting("Preferences", "backupPath")
         archivePath = GetSetting("Preferences", "archivePath")

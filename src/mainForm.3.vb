@@ -249,6 +249,10 @@ Partial Public Class mainForm
         Dim fsr As FileSecurity = File.GetAccessControl(DBName)           'Get access control list for current file
         fsr.AddAccessRule(New FileSystemAccessRule("Everyone", FileSystemRights.FullControl, AccessControlType.Allow))
         File.SetAccessControl(t, fsr)                                     'Copy to the new file
+      Catch ex As Exception
+        LogStatus("Could not copy the access list of " & DBName & ".  Error = " & ex.Message)
+      End Try
+      Try
         ' The open handles must be released, or the rename of DBName fails.
         brDB.Close()
         bwDB.Close()

@@ -82,7 +82,7 @@ Partial Public Class mainForm
 			' key in place.
 			If prefWindow.tbFlag1.Text <> "" Then
 				flagLabels(4) = prefWindow.tbFlag1.Text
-				If prefWindow.tbKey1.Text <> "" Then flagKeys(4) = prefWindow.tbKey1.Text.ToUpper.ToCharArray()(0)
+				If prefWindow.tbKey1.Text <> "" Then flagKeys(4) = AscW(prefWindow.tbKey1.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt1.Visible = True
 				SaveSetting("Preferences", "Label1", prefWindow.tbFlag1.Text)
 				SaveSetting("Preferences", "Key1", prefWindow.tbKey1.Text)
@@ -97,7 +97,7 @@ Partial Public Class mainForm
 			End If
 			If prefWindow.tbFlag2.Text <> "" Then
 				flagLabels(5) = prefWindow.tbFlag2.Text
-				If prefWindow.tbKey2.Text <> "" Then flagKeys(5) = prefWindow.tbKey2.Text.ToUpper.ToCharArray()(0)
+				If prefWindow.tbKey2.Text <> "" Then flagKeys(5) = AscW(prefWindow.tbKey2.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt2.Visible = True
 				SaveSetting("Preferences", "Label2", prefWindow.tbFlag2.Text)
 				SaveSetting("Preferences", "Key2", prefWindow.tbKey2.Text)
@@ -110,7 +110,7 @@ Partial Public Class mainForm
 			End If
 			If prefWindow.tbFlag3.Text <> "" Then
 				flagLabels(6) = prefWindow.tbFlag3.Text
-				If prefWindow.tbKey3.Text <> "" Then flagKeys(6) = prefWindow.tbKey3.Text.ToUpper.ToCharArray()(0)
+				If prefWindow.tbKey3.Text <> "" Then flagKeys(6) = AscW(prefWindow.tbKey3.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt3.Visible = True
 				SaveSetting("Preferences", "Label3", prefWindow.tbFlag3.Text)
 				SaveSetting("Preferences", "Key3", prefWindow.tbKey3.Text)
@@ -123,7 +123,7 @@ Partial Public Class mainForm
 			End If
 			If prefWindow.tbFlag4.Text <> "" Then
 				flagLabels(7) = prefWindow.tbFlag4.Text
-				If prefWindow.tbKey4.Text <> "" Then flagKeys(7) = prefWindow.tbKey4.Text.ToUpper.ToCharArray()(0)
+				If prefWindow.tbKey4.Text <> "" Then flagKeys(7) = AscW(prefWindow.tbKey4.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt4.Visible = True
 				SaveSetting("Preferences", "Label4", prefWindow.tbFlag4.Text)
 				SaveSetting("Preferences", "Key4", prefWindow.tbKey4.Text)
