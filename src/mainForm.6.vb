@@ -252,6 +252,7 @@ Partial Public Class mainForm
             ' After archiving, the record points to the new location and must be saved.
             idx.apd.Filename = topath
             idx.status = IDXStatus.dirty
+            AddIndex(idx, True)
             LogStatus("Archived: " & frompath & " to " & topath, EventLogEntryType.Information)
 
         Else

@@ -1,0 +1,16 @@
+# make build: the stand-ins, the help file, the program and its tests.
+# make test: build, then run the tests under Xvfb.   make run: start the program (run.sh).
+build:
+	$(MAKE) -C stubs/mp4v2
+	cd help && chmcmd MovieLibrary.hhp
+	dotnet build stubs/update-server/UpdateServer.vbproj
+	dotnet build tests/MovieLibrary.Tests.vbproj
+
+test: build
+	mkdir -p /tmp/movielibrary-tests && LD_LIBRARY_PATH=$(CURDIR)/tests/bin/Debug/net48 MONO_IOMAP=all MONO_REGISTRY_PATH=/tmp/movielibrary-tests/registry \
+	  xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test tests/MovieLibrary.Tests.vbproj --no-build
+
+run:
+	./run.sh
+
+.PHONY: build test run

@@ -1,0 +1,149 @@
+Imports System.Xml
+
+Public Class FileJobsTests
+
+    Private Function Library(ByVal dir As String) As mainForm
+        NewDatabase(dir & "FILES.MXA")
+        AddMovie(Copy("MOVIE.M4V", dir))
+        AddMovie(Copy("EPISODE2.M4V", dir))
+        AddMovie(Copy("EPISODE9.M4V", dir))
+        Return MainWindow()
+    End Function
+
+    <Fact>
+    Public Sub ExportTab_WritesTheChosenFields_WithOrWithoutEpisodes()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Library(dir)
+        For Each field As Integer In {2, 8, 19}
+            exportFields.Add(field, CStr(field))
+        Next
+
+        CallPrivate(f, "ExportTab", dir & "SEASONS.TXT")
+        exportEpisodes = True
+        CallPrivate(f, "ExportTab", dir & "EPISODES.TXT")
+
+        Dim seasons() As String = File.ReadAllLines(dir & "SEASONS.TXT")
+        Assert.Equal("Title" & vbTab & "Date" & vbTab & "Flags" & vbTab, seasons(0))
+        Assert.Equal(3, seasons.Length)
+        Assert.StartsWith("Test Movie" & vbTab & "2001" & vbTab & "False" & vbTab & "False" & vbTab & "False" & vbTab & "True" & vbTab, seasons(1))
+        Assert.Equal(4, File.ReadAllLines(dir & "EPISODES.TXT").Length)
+    End Sub
+
+    <Fact>
+    Public Sub ExportXML_WritesAMovieElementForEachEpisode()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Library(dir)
+        exportFields.Add(2, "2")
+        exportFields.Add(14, "14")
+
+        CallPrivate(f, "ExportXML", dir & "LIST.XML")
+
+        Dim xd As New XmlDocument
+        xd.Load(dir & "LIST.XML")
+        Dim titles = xd.SelectNodes("/Movies/Movie/Title").Cast(Of XmlNode)().Select(Function(n) n.InnerText)
+        Assert.Equal({"Episode 2", "Episode 9", "Test Movie"}, titles.OrderBy(Function(s) s))
+        Assert.Equal(3, xd.SelectNodes("/Movies/Movie/TVEpisodeNum").Count)
+        Assert.Null(xd.SelectSingleNode("/Movies/Movie/Date"))
+    End Sub
+
+    <Fact>
+    Public Sub BackupFile_CopiesAsTheOverwritePreferenceSays_InTheITunesLayout()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Library(dir)
+        Dim movie As IDXData = LVItoIDX(Entry("Test Movie").Tag)
+        Dim episode As IDXData = index(GetAllEpisodes(LVItoIDX(Entry("Test Show Season 1").Tag))(1))
+        CheckAPD(episode, True)
+        Directory.CreateDirectory(dir & "BACKUP")
+        Dim target As String = dir & "BACKUP/MOVIE.M4V"
+
+        CallPrivate(f, "BackupFile", movie, dir & "BACKUP\", False)
+        Assert.True(File.Exists(target))
+        File.WriteAllText(target, "old")
+        overwrite = 2
+        CallPrivate(f, "BackupFile", movie, dir & "BACKUP\", False)
+        Assert.Equal("old", File.ReadAllText(target))
+        overwrite = 1
+        CallPrivate(f, "BackupFile", movie, dir & "BACKUP\", False)
+        Assert.Equal(New FileInfo(dir & "MOVIE.M4V").Length, New FileInfo(target).Length)
+
+        autoITunes = True
+        CallPrivate(f, "BackupFile", movie, dir & "BACKUP\", False)
+        CallPrivate(f, "BackupFile", episode, dir & "BACKUP\", False)
+        Assert.True(File.Exists(dir & "BACKUP/Movies/MOVIE.M4V"))
+        Assert.True(File.Exists(dir & "BACKUP/TV Shows/Test Show/EPISODE2.M4V"))
+
+        File.Delete(dir & "MOVIE.M4V")
+        CallPrivate(f, "BackupFile", movie, dir & "BACKUP\", False)
+        Assert.Contains(dir & "MOVIE.M4V does not exist.", Status())
+    End Sub
+
+    <Fact>
+    Public Sub Cancel_StopsAnImportOfAFolder()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = MainWindow()
+        NewDatabase(dir & "CANCEL.MXA")
+        Directory.CreateDirectory(dir & "IN/SUB")
+        Copy("MOVIE.M4V", dir & "IN/")
+        Copy("EPISODE2.M4V", dir & "IN/")
+        Copy("EPISODE9.M4V", dir & "IN/SUB/")
+        Dim handler As EventHandler = Sub()
+                                          If Status().Contains("New file:") Then f.mnuCancel.PerformClick()
+                                      End Sub
+        AddHandler f.lbStatus.SelectedIndexChanged, handler
+        Dim total As Integer
+        Try
+            total = CInt(CallPrivate(f, "GetNewMovies", dir & "IN"))
+        Finally
+            RemoveHandler f.lbStatus.SelectedIndexChanged, handler
+        End Try
+        Assert.Equal(1, total)
+
+        cancel = False
+        Assert.Equal(2, CInt(CallPrivate(f, "GetNewMovies", dir & "IN")))
+        Assert.Equal(3, index.Cast(Of IDXData)().Count(Function(i) i.key.StartsWith("0") OrElse i.key.StartsWith("1")))
+    End Sub
+
+    <Fact>
+    Public Sub FixDB_RemovesStrayCommasInGenres_AndSaves()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Library(dir)
+        Dim idx As IDXData = LVItoIDX(Entry("Test Movie").Tag)
+        idx.apd.Genre = "Drama,,Comedy,"
+
+        f.mnuFixDB.PerformClick()
+        Reopen()
+
+        Assert.Equal("Drama,Comedy", LVItoIDX(Entry("Test Movie").Tag).apd.Genre)
+    End Sub
+
+    <Fact>
+    Public Sub MLDroid_RefreshWritesEachMovie_AndAnImportAppendsItsLine()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Library(dir)
+        MLDroidFileName = dir & "LIST.MLDROID"
+
+        f.mnuMLDroidRefresh.PerformClick()
+        Dim lines() As String = File.ReadAllLines(MLDroidFileName)
+        Assert.Single(lines)
+        Assert.StartsWith("Test Movie" & vbTab & "Ann Actor" & vbTab & "2001" & vbTab & "Drama", lines(0))
+        Assert.EndsWith(vbTab & "False" & vbTab & "False" & vbTab & "False" & vbTab & "True" & vbTab & "False" & vbTab & "False" & vbTab & "False" & vbTab & "False", lines(0))
+
+        MLDroid = True
+        AddMovie(Copy("EPISODE10.M4V", dir))
+        Assert.Equal(2, File.ReadAllLines(MLDroidFileName).Length)
+    End Sub
+
+    <Fact>
+    Public Sub ValidateLocations_ReportsAMissingFile()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Library(dir)
+        File.Delete(dir & "EPISODE9.M4V")
+
+        f.mnuValidateLocations.PerformClick()
+
+        Assert.Contains(dir & "EPISODE9.M4V doesn't exist for Test Show Season 1 Episode 9", Status())
+        Assert.DoesNotContain("MOVIE.M4V doesn't exist", Status())
+        Assert.Contains("Validation complete", Status())
+    End Sub
+
+End Class

@@ -1,0 +1,132 @@
+Imports System.Threading
+
+Public Class StartAndDatabaseTests
+
+    <Fact>
+    Public Sub Start_ListsTheLastDatabaseAndCarriesOnPastTheShares()
+        Dim dir As String = Fresh()
+        NewDatabase(dir & "START.MXA")
+        AddMovie(Copy("MOVIE.M4V", dir))
+        SaveDatabase()
+        CloseDatabase()
+        SaveSetting(sectionName, "DBName", dir & "START.MXA")
+        SaveSetting(sectionName, "DBPath", dir)
+        SaveSetting(sectionName, "CheckForUpdates", "False")
+        DBName = ""
+        DBLoadComplete = False
+        MovieLibrary.My.MyProject.Forms.mainForm = Nothing
+
+        Dim f As mainForm = MainWindow()
+        f.Show()
+        Dim waited As Integer = 0
+        While Not DBLoadComplete AndAlso waited < 1000
+            Application.DoEvents()
+            Thread.Sleep(10)
+            waited += 1
+        End While
+
+        Assert.True(DBLoadComplete)
+        Assert.Equal({"Test Movie"}, Listed())
+        Assert.Contains("Could not read the shares", Status())
+        Assert.True(File.Exists(dir & "MovieLibrary.log"))
+    End Sub
+
+    <Fact>
+    Public Sub Record_IsReadBackAsWritten_FullAndPartial()
+        Dim apd As New APData With {.Title = "T", .Kind = "TV Show", .Director = "D", .Producer = "P", .Screenwriter = "S",
+            .Actors = "A", .Cast = "C", .MovieDate = "2001", .Rating = "R", .Genre = "G", .TVShow = "Sh", .TVSeason = 3,
+            .TVEpisodeID = "E3", .TVEpisode = 7, .TVNetwork = "N", .ShortDescription = "SD", .LongDescription = "LD",
+            .HD = True, .CNID = 42, .flags = 5, .Filename = "F.M4V", .duration = TimeSpan.FromSeconds(90),
+            .Cover = New Bitmap(8, 6)}
+        apd.Chapters = {New chapterData With {.number = 1, .title = "One", .duration = New TimeSpan(0, 1, 30)}}
+        Dim ms As New MemoryStream
+        apd.Write(New BinaryWriter(ms))
+
+        For Each full As Boolean In {True, False}
+            ms.Position = 0
+            Dim back As New APData
+            Assert.True(back.Read(New BinaryReader(ms), full))
+            Assert.Equal({"T", "TV Show", "D", "P", "S", "A", "C", "2001", "R", "G", "Sh", "E3", "N", "SD", "LD", "F.M4V"},
+                         {back.Title, back.Kind, back.Director, back.Producer, back.Screenwriter, back.Actors, back.Cast,
+                          back.MovieDate, back.Rating, back.Genre, back.TVShow, back.TVEpisodeID, back.TVNetwork,
+                          back.ShortDescription, back.LongDescription, back.Filename})
+            Assert.Equal({3, 7, 42, 5}, {back.TVSeason, back.TVEpisode, back.CNID, CInt(back.flags)})
+            Assert.True(back.HD)
+            Assert.Equal(90.0, back.duration.TotalSeconds)
+            Assert.Equal("One", back.Chapters(0).title)
+            Assert.Equal(New TimeSpan(0, 1, 30), back.Chapters(0).duration)
+            If full Then Assert.Equal(New Size(8, 6), back.Cover.Size) Else Assert.Null(back.Cover)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub NewDatabase_SavedAndOpenedAgain_ListsTheSameEntries()
+        Dim dir As String = Fresh()
+        NewDatabase(dir & "NEW.MXA")
+        AddMovie(Copy("MOVIE.M4V", dir))
+        AddMovie(Copy("EPISODE2.M4V", dir))
+        AddMovie(Copy("EPISODE9.M4V", dir))
+        Dim before As List(Of String) = Listed()
+
+        Reopen()
+
+        Assert.Equal(before.OrderBy(Function(s) s), Listed().OrderBy(Function(s) s))
+        Assert.Equal(2, Listed().Count)
+        CheckAPD(Entry("Test Show Season 1").Tag, True)
+        Assert.Equal(2, SeasonCount())
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseWithoutIndex_IsRebuilt_AskingForAMissingEpisodeNumber()
+        Dim dir As String = Fresh()
+        NewDatabase(dir & "REBUILD.MXA")
+        AddMovie(Copy("MOVIE.M4V", dir))
+        AddMovie(Copy("EPISODE2.M4V", dir))
+        AddMovie(Copy("EPISODE9.M4V", dir))
+        Dim zero As APData = ReadAP(Copy("EPISODE10.M4V", dir))
+        zero.TVEpisode = 0
+        zero.Title = "Episode 0"
+        zero.WriteAtEnd(bwDB)
+        SaveDatabase()
+        CloseDatabase()
+        File.Delete(dir & "REBUILD.idx")
+        index = New ArrayList
+        Dim asked As String = Nothing
+        WhenShown(Of ZeroEpisode)(Sub(z)
+                                      asked = z.tbTitle.Text
+                                      z.tbEpisode.Text = "10"
+                                      z.btnOK.PerformClick()
+                                  End Sub)
+
+        ReadDatabase()
+
+        Assert.Equal("Episode 0", asked)
+        Assert.True(File.Exists(dir & "REBUILD.idx"))
+        Assert.Equal({"Test Movie", "Test Show Season 1"}, Listed().OrderBy(Function(s) s))
+        Assert.Equal(3, SeasonCount())
+    End Sub
+
+    <Fact>
+    Public Sub Compact_DropsDeletedEntries_AndKeepsTheRestReadable()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = MainWindow()
+        NewDatabase(dir & "COMPACT.MXA")
+        AddMovie(Copy("MOVIE.M4V", dir))
+        AddMovie(Copy("EPISODE2.M4V", dir))
+        SaveDatabase()
+        SelectOnly("Test Movie")
+        CallPrivate(f, "lvMovies_KeyDown", f.lvMovies, Key(Keys.Delete))
+        SaveDatabase()
+        Dim sizeBefore As Long = fsDB.Length
+
+        f.mnuCompact.PerformClick()
+
+        Assert.True(fsDB.Length < sizeBefore)
+        Assert.Equal({"Test Show Season 1"}, Listed())
+        Assert.DoesNotContain(File.ReadAllLines(IDXName), Function(l) l.Split(ff)(4) = "1")
+        SelectOnly("Test Show Season 1")
+        f.lvMovies_SelectedIndexChanged(Nothing, Nothing)
+        Assert.Equal("Test Show", f.tbShow.Text)
+    End Sub
+
+End Class
