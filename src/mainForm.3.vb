@@ -116,6 +116,9 @@ Partial Public Class mainForm
         decoding = False
         database = New MovieDatabase(100)
         index = New ArrayList
+        byKey = New Hashtable
+        byShowIndex = New Hashtable
+        dontSave = False
         DBName = ofDialog.FileName
         ' "C:\Movies\home.mxa" shows as "home.mxa". A name without a backslash is shown whole.
         z = DBName.LastIndexOf("\"c)
