@@ -148,6 +148,29 @@ Module Helpers
         timer.Start()
     End Sub
 
+    ''' <summary>
+    ''' Answers the next file dialog or message box with that title: types the text (a file name)
+    ''' into its box, if any, and clicks the button.
+    ''' </summary>
+    Friend Sub WhenAsked(ByVal title As String, ByVal button As String, Optional ByVal text As String = Nothing)
+        WhenShown(Of Form)(Sub(f)
+                               If f.Text <> title Then
+                                   WhenAsked(title, button, text)
+                                   Return
+                               End If
+                               Dim all As New List(Of Control)
+                               Dim walk As Action(Of Control) = Sub(c)
+                                                                    all.Add(c)
+                                                                    For Each child As Control In c.Controls
+                                                                        walk(child)
+                                                                    Next
+                                                                End Sub
+                               walk(f)
+                               If text IsNot Nothing Then all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = text
+                               all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
+                           End Sub)
+    End Sub
+
     Friend Function Key(ByVal k As Keys) As KeyEventArgs
         Return New KeyEventArgs(k)
     End Function

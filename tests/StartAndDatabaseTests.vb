@@ -32,6 +32,26 @@ Public Class StartAndDatabaseTests
     End Sub
 
     <Fact>
+    Public Sub NewDatabase_AfterAnother_HoldsOnlyItsOwnEntries_AndExitSavesIt()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = MainWindow()
+        NewDatabase(dir & "FIRST.MXA")
+        AddMovie(Copy("MOVIE.M4V", dir))
+        SaveDatabase()
+        dontSave = True
+        loadComplete = True
+
+        WhenAsked("Create Movie Database", "Open", dir & "SECOND.MXA")
+        f.mnuNew.PerformClick()
+        AddMovie(Copy("MOVIE.M4V", dir))
+        CallPrivate(f, "mainForm_FormClosed", f, New FormClosedEventArgs(CloseReason.UserClosing))
+
+        Assert.Equal(dir & "SECOND.MXA", DBName)
+        Assert.Equal({"Test Movie"}, Listed())
+        Assert.Single(File.ReadAllLines(dir & "SECOND.idx"))
+    End Sub
+
+    <Fact>
     Public Sub Record_IsReadBackAsWritten_FullAndPartial()
         Dim apd As New APData With {.Title = "T", .Kind = "TV Show", .Director = "D", .Producer = "P", .Screenwriter = "S",
             .Actors = "A", .Cast = "C", .MovieDate = "2001", .Rating = "R", .Genre = "G", .TVShow = "Sh", .TVSeason = 3,
