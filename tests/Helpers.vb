@@ -133,12 +133,12 @@ Module Helpers
         Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(target, args)
     End Function
 
-    ''' <summary>Answers the next form of type T that the code under test shows modally.</summary>
-    Friend Sub WhenShown(Of T As Form)(ByVal answer As Action(Of T))
+    ''' <summary>Answers the next form of type T (that matches) which the code under test shows modally.</summary>
+    Friend Sub WhenShown(Of T As Form)(ByVal answer As Action(Of T), Optional ByVal match As Func(Of T, Boolean) = Nothing)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
-                                       If TypeOf f Is T AndAlso f.Visible Then
+                                       If TypeOf f Is T AndAlso f.Visible AndAlso (match Is Nothing OrElse match(DirectCast(f, T))) Then
                                            timer.Stop()
                                            answer(DirectCast(f, T))
                                            Exit For
@@ -154,10 +154,6 @@ Module Helpers
     ''' </summary>
     Friend Sub WhenAsked(ByVal title As String, ByVal button As String, Optional ByVal text As String = Nothing)
         WhenShown(Of Form)(Sub(f)
-                               If f.Text <> title Then
-                                   WhenAsked(title, button, text)
-                                   Return
-                               End If
                                Dim all As New List(Of Control)
                                Dim walk As Action(Of Control) = Sub(c)
                                                                     all.Add(c)
@@ -168,7 +164,7 @@ Module Helpers
                                walk(f)
                                If text IsNot Nothing Then all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = text
                                all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
-                           End Sub)
+                           End Sub, Function(f) f.Text = title)
     End Sub
 
     Friend Function Key(ByVal k As Keys) As KeyEventArgs
