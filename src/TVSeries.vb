@@ -130,14 +130,14 @@ Public Class TVSeries
                 index(idx.idxSub) = idx
 
                 ' The key is a list of fields separated by Chr(12). Field 0 is "1" for an episode
-                ' and "2" for a season. Fields 4 and 5 find the series record whose episode count
+                ' and "2" for a season. Fields 6 and 7 find the series record whose episode count
                 ' is kept.
                 bkey = idx.key.Split(Chr(12))
                 ' Deleting an episode lowers the series record's TVEpisode by one. If
                 ' GetVirtTVShowIndex returns -1, the count is left as it is.
                 If bkey(0) = "1" Then
                     '* We have deleted an episode. 
-                    subsIdx = GetVirtTVShowIndex(bkey(4), bkey(5))
+                    subsIdx = GetVirtTVShowIndex(bkey(6), bkey(7))
                     If subsIdx <> -1 Then
                         NewIDX = index(subsIdx)
                         ' That record's details may not be loaded yet, so they are read from brDB

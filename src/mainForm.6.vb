@@ -427,11 +427,11 @@ Partial Public Class mainForm
                 idx.key = UpdateIDXKey(idx)
                 index(idx.idxSub) = idx
                 ' The key holds fields separated by ChrW(12). Field 0 decides the follow-up: "1"
-                ' means the entry is counted under the virtual TV show found from fields 4 and 5,
+                ' means the entry is counted under the virtual TV show found from fields 6 and 7,
                 ' and "2" means a series entry whose episodes go with it.
                 Dim keyBits() As String = idx.key.Split(ChrW(12))
                 If keyBits(0) = "1" Then
-                    Dim indexAD As Integer = GetVirtTVShowIndex(keyBits(4), keyBits(5))
+                    Dim indexAD As Integer = GetVirtTVShowIndex(keyBits(6), keyBits(7))
                     If indexAD <> -1 Then
                         Dim idx2 As IDXData = index(indexAD)
                         ' A virtual show with one episode may have no loaded APData, so it is read
