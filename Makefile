@@ -7,7 +7,9 @@ build:
 	dotnet build tests/MovieLibrary.Tests.vbproj
 
 test: build
-	mkdir -p /tmp/movielibrary-tests && LD_LIBRARY_PATH=$(CURDIR)/tests/bin/Debug/net48 MONO_IOMAP=all MONO_REGISTRY_PATH=/tmp/movielibrary-tests/registry \
+	@# HOME is a folder of the tests, so their settings (~/.mono/registry) are not the user's.
+	rm -rf /tmp/movielibrary-tests && mkdir -p /tmp/movielibrary-tests && \
+	  DOTNET_CLI_HOME=$(HOME) HOME=/tmp/movielibrary-tests LD_LIBRARY_PATH=$(CURDIR)/tests/bin/Debug/net48 MONO_IOMAP=all \
 	  xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test tests/MovieLibrary.Tests.vbproj --no-build
 
 run:
