@@ -243,7 +243,7 @@ Partial Public Class mainForm
                             tvShows = GetAllEpisodes(idx)
                             For Each i In tvShows
                                 idxp = index(i)
-                                CheckAPD(idxp, False)
+                                CheckAPD(idxp, True)
                                 BackupFile(idxp, prefix, archive)
                             Next
                         Else
