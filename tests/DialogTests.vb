@@ -2,13 +2,8 @@ Public Class DialogTests
 
     Private Function Library() As mainForm
         Dim dir As String = Fresh()
-        NewDatabase(dir & "LIST.MXA")
         allSeasonEpisodes = True
-        AddMovie(Copy("MOVIE.M4V", dir))
-        AddMovie(Copy("EPISODE10.M4V", dir))
-        AddMovie(Copy("EPISODE2.M4V", dir))
-        AddMovie(Copy("EPISODE9.M4V", dir))
-        Return MainWindow()
+        Return Imported(dir, "MOVIE.M4V", "EPISODE10.M4V", "EPISODE2.M4V", "EPISODE9.M4V")
     End Function
 
     Private Function SearchFor(ByVal fill As Action(Of Search)) As List(Of String)

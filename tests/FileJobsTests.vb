@@ -3,11 +3,7 @@ Imports System.Xml
 Public Class FileJobsTests
 
     Private Function Library(ByVal dir As String) As mainForm
-        NewDatabase(dir & "FILES.MXA")
-        AddMovie(Copy("MOVIE.M4V", dir))
-        AddMovie(Copy("EPISODE2.M4V", dir))
-        AddMovie(Copy("EPISODE9.M4V", dir))
-        Return MainWindow()
+        Return Imported(dir, "MOVIE.M4V", "EPISODE2.M4V", "EPISODE9.M4V")
     End Function
 
     <Fact>

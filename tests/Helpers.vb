@@ -74,6 +74,15 @@ Module Helpers
         CallPrivate(MainWindow(), "EnableMenus")
     End Sub
 
+    ''' <summary>A new database in the folder with the named test files imported, in that order.</summary>
+    Friend Function Imported(ByVal dir As String, ByVal ParamArray names() As String) As mainForm
+        NewDatabase(dir & "LIST.MXA")
+        For Each name As String In names
+            AddMovie(Copy(name, dir))
+        Next
+        Return MainWindow()
+    End Function
+
     Friend Sub CloseDatabase()
         If bwDB IsNot Nothing Then bwDB.Close()
         If brDB IsNot Nothing Then brDB.Close()

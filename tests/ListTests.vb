@@ -2,13 +2,8 @@ Public Class ListTests
 
     Private Function Library(ByVal allEpisodes As Boolean) As mainForm
         Dim dir As String = Fresh()
-        NewDatabase(dir & "LIST.MXA")
         allSeasonEpisodes = allEpisodes
-        AddMovie(Copy("MOVIE.M4V", dir))
-        AddMovie(Copy("EPISODE2.M4V", dir))
-        AddMovie(Copy("EPISODE9.M4V", dir))
-        AddMovie(Copy("EPISODE10.M4V", dir))
-        Return MainWindow()
+        Return Imported(dir, "MOVIE.M4V", "EPISODE2.M4V", "EPISODE9.M4V", "EPISODE10.M4V")
     End Function
 
     Private Sub Press(ByVal f As mainForm, ByVal k As Keys)
