@@ -141,15 +141,13 @@ errHndlr:
     End Sub
 
     Private Sub tbKey_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbKey1.TextChanged, tbKey2.TextChanged, tbKey3.TextChanged, tbKey4.TextChanged
-        Dim ltr As String
         Dim tb As TextBox = CType(sender, TextBox)
 
         ' Option Compare Text makes these tests case-insensitive, so lowercase letters also match.
-        ltr = tb.Text
         If tb.Text = "W" OrElse tb.Text = "D" OrElse tb.Text = "S" _
             OrElse tb.Text = "N" OrElse tb.Text = "V" Then
             LogError("W, D, S and N are reserved for Watched, Don't Watch, Watch Soon and New")
-            tb.Text = ltr
+            tb.Text = ""
         Else
             tb.Text = tb.Text.ToUpper
         End If

@@ -405,7 +405,7 @@ Partial Public Class mainForm
 
             For i As Integer = 0 To index.Count - 1
                 idx = index(i)
-                CheckAPD(idx, False)
+                CheckAPD(idx, True)
 
                 ' Entries whose key starts with 2, and free entries, are left out of the
                 ' validation file.

@@ -32,13 +32,17 @@ typedef struct { int32_t numSamples, timeScale; int64_t duration; } VBChapterInf
 static uint8_t *cover;
 static int coverSize;
 
+/* The program hands over Windows paths such as /ARCHIVE\FILM.M4V; the path separator here is /. */
 void *MP4Read(const char *filename)
 {
     AVFormatContext *fc = NULL;
     AVDictionary *opts = NULL;
+    char *path = strdup(filename);
+    for (char *c = path; *c; c++) if (*c == '\\') *c = '/';
     av_log_set_level(AV_LOG_QUIET);
     av_dict_set(&opts, "export_all", "1", 0);
-    int rc = avformat_open_input(&fc, filename, av_find_input_format("mov"), &opts);
+    int rc = avformat_open_input(&fc, path, av_find_input_format("mov"), &opts);
+    free(path);
     av_dict_free(&opts);
     return rc < 0 ? NULL : fc;
 }
