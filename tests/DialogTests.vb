@@ -104,4 +104,169 @@ Public Class DialogTests
         Assert.Equal(1, CInt(CType(Entry("Test Show Season 1").Tag, IDXData).flags))
     End Sub
 
+    <Fact>
+    Public Sub TVSeriesWindow_DeletesRenamesAndRefreshesItsEpisodes()
+        Dim f As mainForm = Library()
+        Dim dir As String = DBPath
+        allSeasonEpisodes = False
+        FillLV()
+        moviePlayer = "true"
+        File.Copy(dir & "EPISODE2.M4V", dir & "RENAMED.M4V")
+        File.Copy(dir & "EPISODE10.M4V", dir & "TEN.M4V")
+        SelectOnly("Test Show Season 1")
+        WhenShown(Of TVSeries)(Sub(t)
+                                   Dim pick As Action(Of String) = Sub(episode)
+                                                                       For Each i As ListViewItem In t.lvEpisodes.Items
+                                                                           i.Selected = i.Text.Trim().EndsWith(episode)
+                                                                       Next
+                                                                   End Sub
+                                   pick("Episode 9")
+                                   CallPrivate(t, "lvEpisodes_KeyUp", t.lvEpisodes, Key(Keys.D))
+                                   pick("Episode 2")
+                                   t.tbFilename.Text = dir & "RENAMED.M4V"
+                                   CallPrivate(t, "cmnuRefresh_Click", t, EventArgs.Empty)
+                                   pick("Episode 10")
+                                   WhenAsked("Open Movie File", "Open", dir & "TEN.M4V")
+                                   CallPrivate(t, "cmnuRefreshFile_Click", t, EventArgs.Empty)
+                                   t.Close()
+                               End Sub)
+        CallPrivate(f, "lvMovies_Doubleclick", f.lvMovies, EventArgs.Empty)
+        Reopen()
+
+        Assert.Equal(2, SeasonCount())
+        Dim files As New List(Of String)
+        For i As Integer = 0 To index.Count - 1
+            Dim episode As IDXData = index(i)
+            If episode.status <> IDXStatus.free AndAlso episode.key.StartsWith("1") Then
+                CheckAPD(episode)
+                files.Add(episode.apd.Filename)
+            End If
+        Next
+        Assert.Equal({dir & "RENAMED.M4V", dir & "TEN.M4V"}, files.OrderBy(Function(n) n))
+        Assert.DoesNotContain("could not be opened", Status())
+    End Sub
+
+    <Fact>
+    Public Sub Preferences_SavesEachOption_AndTheNextStartReadsItBack()
+        Dim f As mainForm = Library()
+        Try
+            WhenShown(Of Preferences)(Sub(p)
+                                          p.cbAllEpisodes.Checked = False
+                                          p.cbDisplayYear.Checked = True
+                                          p.cbStripParens.Checked = True
+                                          p.cbSort.Checked = True
+                                          p.tbFlag1.Text = "Kids"
+                                          p.tbKey1.Text = "k"
+                                          p.lbFlags.ClearSelected()
+                                          p.lbFlags.SetSelected(2, True)
+                                          p.tbMoviePlayer.Text = "/usr/bin/player"
+                                          p.tbDirRedirectFrom.Text = "m:\movies"
+                                          p.cbOverwrite.SelectedIndex = 2
+                                          p.seExportFields = New Collection
+                                          p.seExportFields.Add(2, "2")
+                                          p.seExportFields.Add(8, "8")
+                                          p.localSE = True
+                                          p.OK_Button.PerformClick()
+                                      End Sub)
+            f.mnuPreferences.PerformClick()
+            Assert.Equal({"Test Movie (2001)", "Test Show (2005)  Season 1"}, Listed())
+            Assert.True(f.cmnuOpt1.Available)
+
+            allSeasonEpisodes = True
+            displayYear = False
+            stripParens = False
+            sortList = False
+            flagLabels(4) = Nothing
+            flagKeys(4) = 0
+            moviePlayer = Nothing
+            dirRedirectFrom = Nothing
+            overwrite = 0
+            defaultFlag = 8
+            exportFields = New Collection
+            exportEpisodes = False
+            ReadPreferences()
+
+            Assert.False(allSeasonEpisodes)
+            Assert.True(displayYear AndAlso stripParens AndAlso sortList AndAlso exportEpisodes)
+            Assert.Equal("Kids", flagLabels(4))
+            Assert.Equal(AscW("K"c), CInt(flagKeys(4)))
+            Assert.Equal(4, CInt(defaultFlag))
+            Assert.Equal("/usr/bin/player", moviePlayer)
+            Assert.Equal("M:\MOVIES", dirRedirectFrom)
+            Assert.Equal(2, overwrite)
+            Assert.Equal({2, 8}, exportFields.Cast(Of Integer)())
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\GarteBex\Movie Library\" & sectionName, False)
+            flagLabels(4) = Nothing
+            flagKeys(4) = 0
+            moviePlayer = Nothing
+            f.cmnuOpt1.Visible = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Preferences_RefusesAReservedKey_AndTheSameKeyTwice()
+        Fresh()
+        Dim key1 As String = Nothing
+        Dim stillOpen As Boolean
+        WhenShown(Of Preferences)(Sub(p)
+                                      p.tbKey1.Text = "w"
+                                      key1 = p.tbKey1.Text
+                                      p.tbKey1.Text = "k"
+                                      p.tbKey2.Text = "K"
+                                      p.OK_Button.PerformClick()
+                                      stillOpen = p.Visible
+                                      p.Cancel_Button.PerformClick()
+                                  End Sub)
+        MainWindow().mnuPreferences.PerformClick()
+
+        Assert.Equal("", key1)
+        Assert.Contains("W, D, S and N are reserved for Watched, Don't Watch, Watch Soon and New", Status())
+        Assert.Contains("Accelerator Keys must be unique.", Status())
+        Assert.True(stillOpen)
+    End Sub
+
+    <Fact>
+    Public Sub Print_GoesOnToANewPageWhenAPageIsFull_InEachListingType()
+        Dim f As mainForm = Library()
+        printFont = New Font("Arial", 12)
+        For Each type As listingType In {listingType.singleLine, listingType.summary, listingType.detailed}
+            printListingType = type
+            f.GetType().GetField("printItemCount", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f, 0)
+            Dim pages As Integer = 0
+            Dim page As Printing.PrintPageEventArgs
+            Do
+                page = New Printing.PrintPageEventArgs(Graphics.FromImage(New Bitmap(850, 1100)), New Rectangle(50, 50, 700, 50), New Rectangle(0, 0, 850, 1100), Nothing)
+                CallPrivate(f, "pd_PrintPage", f, page)
+                pages += 1
+            Loop While page.HasMorePages AndAlso pages < 10
+
+            Assert.InRange(pages, 2, f.lvMovies.Items.Count)
+            Assert.Equal(f.lvMovies.Items.Count, CInt(f.GetType().GetField("printItemCount", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub StatusList_DoubleClick_ShowsEveryLine_AndAboutTheVersion()
+        Dim f As mainForm = MainWindow()
+        Fresh()
+        LogStatus("First line")
+        LogStatus("Second line")
+        Dim lines As New List(Of String)
+        Dim version As String = Nothing
+        WhenShown(Of StatusMessages)(Sub(s)
+                                         lines.AddRange(s.lbStatus.Items.Cast(Of String)())
+                                         s.Close()
+                                     End Sub)
+        CallPrivate(f, "lbStatus_MouseDoubleClick", f.lbStatus, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+        WhenShown(Of AboutBox)(Sub(a)
+                                   version = a.LabelVersion.Text
+                                   a.Close()
+                               End Sub)
+        f.mnuAbout.PerformClick()
+
+        Assert.Equal({"First line", "Second line"}, lines)
+        Assert.Equal("Version 2.9", version)
+    End Sub
+
 End Class

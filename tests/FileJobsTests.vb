@@ -26,6 +26,25 @@ Public Class FileJobsTests
     End Sub
 
     <Fact>
+    Public Sub Export_OverwritesAnExistingFileOnlyAfterYes()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Library(dir)
+        exportFields.Add(2, "2")
+        File.WriteAllText(dir & "OLD.TXT", "old")
+
+        WhenAsked("Export Selected Movies", "Open", dir & "OLD.TXT")
+        WhenAsked("MovieLibrary", "No")
+        f.mnuExport.PerformClick()
+        Assert.Equal("old", File.ReadAllText(dir & "OLD.TXT"))
+        Assert.Contains("Export canceled.", Status())
+
+        WhenAsked("Export Selected Movies", "Open", dir & "OLD.TXT")
+        WhenAsked("MovieLibrary", "Yes")
+        f.mnuExport.PerformClick()
+        Assert.Equal("Title" & vbTab, File.ReadAllLines(dir & "OLD.TXT")(0))
+    End Sub
+
+    <Fact>
     Public Sub ExportXML_WritesAMovieElementForEachEpisode()
         Dim dir As String = Fresh()
         Dim f As mainForm = Library(dir)
@@ -127,6 +146,31 @@ Public Class FileJobsTests
         MLDroid = True
         AddMovie(Copy("EPISODE10.M4V", dir))
         Assert.Equal(2, File.ReadAllLines(MLDroidFileName).Length)
+    End Sub
+
+    <Fact>
+    Public Sub ValidationFile_ListsEntriesMissingFields_AndItsRefreshFindsMovedFiles()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Imported(dir, "MOVIE.M4V", "NOTAGS.MP4")
+        File.Copy(Path.Combine(DataDir, "NOTAGS.MP4"), dir & "LOST.MP4")
+        AddMovie(dir & "LOST.MP4")
+        Reopen()
+
+        WhenAsked("Create list of files with incomplete information", "Open", dir & "CHECK.LST")
+        f.mnuCreateValidation.PerformClick()
+        Dim lines() As String = File.ReadAllLines(dir & "CHECK.LST")
+        Assert.Equal(2, lines.Length)
+        Assert.StartsWith(dir & "NOTAGS.MP4" & vbVerticalTab, lines(0))
+        Assert.EndsWith(vbVerticalTab & "Date, Rating, Genre, Short Description, Long Description, Cover Art", lines(0))
+
+        Directory.CreateDirectory(dir & "MOVED")
+        File.Move(dir & "NOTAGS.MP4", dir & "MOVED/NOTAGS.MP4")
+        File.Delete(dir & "LOST.MP4")
+        WhenAsked("List of files to refresh", "Open", dir & "CHECK.LST")
+        WhenAsked("Browse For Folder", "OK", dir.TrimEnd("/"c))
+        f.mnuRefreshValidation.PerformClick()
+        Assert.Equal({dir & "LOST"}, Listed())
+        Assert.Contains(index.Cast(Of IDXData)(), Function(i) i.apd IsNot Nothing AndAlso i.apd.Filename = dir & "MOVED/NOTAGS.MP4")
     End Sub
 
     <Fact>

@@ -158,8 +158,8 @@ Module Helpers
     End Sub
 
     ''' <summary>
-    ''' Answers the next file dialog or message box with that title: types the text (a file name)
-    ''' into its box, if any, and clicks the button.
+    ''' Answers the next file dialog, folder dialog or message box with that title: types the text
+    ''' (a file name) into its box, or makes it the folder that the dialog hands back, and clicks the button.
     ''' </summary>
     Friend Sub WhenAsked(ByVal title As String, ByVal button As String, Optional ByVal text As String = Nothing)
         WhenShown(Of Form)(Sub(f)
@@ -171,7 +171,14 @@ Module Helpers
                                                                     Next
                                                                 End Sub
                                walk(f)
-                               If text IsNot Nothing Then all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = text
+                               Dim box As ComboBox = all.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                               If text Is Nothing Then
+                               ElseIf box IsNot Nothing Then
+                                   box.Text = text
+                               Else
+                                   Dim tree As TreeView = all.OfType(Of TreeView)().First()
+                                   CType(tree.GetType().GetField("parentDialog", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(tree), FolderBrowserDialog).SelectedPath = text
+                               End If
                                all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
                            End Sub, Function(f) f.Text = title)
     End Sub

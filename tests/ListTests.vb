@@ -60,4 +60,70 @@ Public Class ListTests
         Assert.Equal(1, index.Cast(Of IDXData)().Count(Function(i) i.status <> IDXStatus.free))
     End Sub
 
+    <Fact>
+    Public Sub HideArchived_LeavesOutTheEntriesWithTheFourthCustomFlag_ShowArchivedListsThemAgain()
+        Dim f As mainForm = Library(False)
+        Dim movie As IDXData = LVItoIDX(Entry("Test Movie").Tag)
+        movie.flags = 128
+        index(movie.idxSub) = movie
+
+        f.mnuHideArchived.PerformClick()
+        Assert.DoesNotContain("Test Movie", Listed())
+        Assert.Equal("Show Archived!", f.mnuHideArchived.Text)
+        f.mnuHideArchived.PerformClick()
+        Assert.Equal({"Test Movie", "Test Show Season 1"}, Listed())
+    End Sub
+
+    <Fact>
+    Public Sub RunUnattended_TurnsTheQuestionsOffAndOn()
+        Dim f As mainForm = MainWindow()
+        Fresh()
+        f.mnuRunUnattended.PerformClick()
+        Assert.False(unattended)
+        f.mnuRunUnattended.PerformClick()
+        Assert.True(unattended)
+        Assert.Equal("Run Attended", f.mnuRunUnattended.Text)
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClick_HandsTheFileToTheMoviePlayer()
+        Dim f As mainForm = Library(False)
+        Dim player As String = DBPath & "PLAY.SH"
+        File.WriteAllText(player, "#!/bin/sh" & vbLf & "echo ""$1"" > " & DBPath & "PLAYED" & vbLf)
+        Diagnostics.Process.Start("chmod", "+x " & player).WaitForExit()
+        moviePlayer = player
+        Try
+            SelectOnly("Test Movie")
+            CallPrivate(f, "lvMovies_Doubleclick", f.lvMovies, EventArgs.Empty)
+            Dim waited As Integer = 0
+            While Not File.Exists(DBPath & "PLAYED") AndAlso waited < 100
+                Threading.Thread.Sleep(50)
+                waited += 1
+            End While
+            Threading.Thread.Sleep(100)
+            Assert.Equal(DBPath & "MOVIE.M4V", File.ReadAllText(DBPath & "PLAYED").Trim())
+        Finally
+            moviePlayer = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Refresh_RereadsTheTags_FromFileTakesTheChosenFile_AndTheFilenameBoxSavesAnEdit()
+        Dim f As mainForm = Library(False)
+        Dim dir As String = DBPath
+        SelectOnly("Test Movie")
+        LVItoIDX(Entry("Test Movie").Tag).apd.Genre = "Changed"
+        CallPrivate(f, "cmnuRefresh_Click", f, EventArgs.Empty)
+        Assert.Equal("Drama", LVItoIDX(Entry("Test Movie").Tag).apd.Genre)
+
+        File.Copy(dir & "MOVIE.M4V", dir & "OTHER.M4V")
+        WhenAsked("Open Movie File", "Open", dir & "OTHER.M4V")
+        CallPrivate(f, "cmnuRefreshFile_Click", f, EventArgs.Empty)
+        Assert.Equal(dir & "OTHER.M4V", LVItoIDX(Entry("Test Movie").Tag).apd.Filename)
+
+        f.tbFilename.Text = dir & "RENAMED.M4V"
+        Reopen()
+        Assert.Equal(dir & "RENAMED.M4V", LVItoIDX(Entry("Test Movie").Tag).apd.Filename)
+    End Sub
+
 End Class

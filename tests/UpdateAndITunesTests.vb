@@ -79,6 +79,9 @@ Public Class UpdateAndITunesTests
         Assert.Equal(Date.Today, Date.Parse(track(4)).Date)
         Reopen()
         Assert.Equal(moved, LVItoIDX(Entry("Test Movie").Tag).apd.Filename)
+        SelectOnly("Test Movie")
+        CallPrivate(MainWindow(), "cmnuRefresh_Click", MainWindow(), EventArgs.Empty)
+        Assert.DoesNotContain("could not be opened", Status())
     End Sub
 
 End Class
