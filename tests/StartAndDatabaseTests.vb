@@ -149,4 +149,42 @@ Public Class StartAndDatabaseTests
         Assert.Equal("Test Show", f.tbShow.Text)
     End Sub
 
+    <Fact>
+    Public Sub CommandLine_DOpensThatDatabase_KListsOneKind_AndABadArgumentIsReported()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Imported(dir, "MOVIE.M4V", "EPISODE2.M4V")
+        SaveDatabase()
+        CloseDatabase()
+        SaveSetting(sectionName, "DBName", dir & "OTHER.MXA")
+        SaveSetting(sectionName, "DBPath", dir)
+        SaveSetting(sectionName, "CheckForUpdates", "False")
+        CheckRegRoot(sectionName).Flush()
+        Dim start As New Diagnostics.ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MovieLibrary.exe") & """ /D " & dir & "LIST.MXA /K Movie")
+        start.UseShellExecute = False
+        start.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim log As String = ""
+        Using program As Diagnostics.Process = Diagnostics.Process.Start(start)
+            For waited As Integer = 0 To 300
+                If File.Exists(dir & "MovieLibrary.log") Then
+                    Using reader As New StreamReader(New FileStream(dir & "MovieLibrary.log", FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                        log = reader.ReadToEnd()
+                    End Using
+                End If
+                If log.Contains("Load complete") Then Exit For
+                Thread.Sleep(100)
+            Next
+            program.Kill()
+        End Using
+        Assert.Contains("Load complete", log)
+
+        parmFilterKind = "Movie"
+        ReadDatabase()
+        parmFilterKind = ""
+        Assert.Equal({"Test Movie"}, Listed())
+
+        Dim argument As String = Environment.GetCommandLineArgs()(1)
+        Assert.False(CBool(CallPrivate(f, "ProcessArgs")))
+        Assert.Contains("Parameter " & argument & " not valid", Status())
+    End Sub
+
 End Class
