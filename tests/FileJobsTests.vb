@@ -119,6 +119,28 @@ Public Class FileJobsTests
     End Sub
 
     <Fact>
+    Public Sub Cancel_StopsABackup()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = Library(dir)
+        Directory.CreateDirectory(dir & "BACKUP")
+        File.WriteAllText(dir & "BACKUP/MOVIE.M4V", "old")
+        overwrite = 2
+        Dim handler As EventHandler = Sub()
+                                          If Status().Contains("copy skipped") Then f.mnuCancel.PerformClick()
+                                      End Sub
+        AddHandler f.lbStatus.SelectedIndexChanged, handler
+        Try
+            WhenAsked("Browse For Folder", "OK", dir & "BACKUP")
+            f.mnuBackup.PerformClick()
+        Finally
+            RemoveHandler f.lbStatus.SelectedIndexChanged, handler
+        End Try
+
+        Assert.Equal({"Test Movie", "Test Show Season 1"}, Listed())
+        Assert.Equal({dir & "BACKUP/MOVIE.M4V"}, Directory.GetFiles(dir & "BACKUP"))
+    End Sub
+
+    <Fact>
     Public Sub FixDB_RemovesStrayCommasInGenres_AndSaves()
         Dim dir As String = Fresh()
         Dim f As mainForm = Library(dir)
