@@ -126,4 +126,25 @@ Public Class ListTests
         Assert.Equal(dir & "RENAMED.M4V", LVItoIDX(Entry("Test Movie").Tag).apd.Filename)
     End Sub
 
+    <Fact>
+    Public Sub Selecting_FillsTheThreeTabs_AndEnlargeShowsTheCoverInItsOwnWindow()
+        Dim f As mainForm = Library(False)
+        SelectOnly("Test Movie")
+        f.lvMovies_SelectedIndexChanged(Nothing, Nothing)
+        Assert.Equal("Drama", f.tbGenre.Text)
+        Assert.Equal("Dee Rector", f.tbDirector.Text)
+        Assert.Equal({"Opening", "Middle", "Ending"}, f.dgvChapters.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(1).Value)))
+        Assert.Equal("40 x 60", f.lblCoverDimensions.Text)
+
+        CallPrivate(f, "btnEnlarge_Click", f, EventArgs.Empty)
+        Dim window As CoverArt = Application.OpenForms.OfType(Of CoverArt)().Single()
+        Assert.Same(f.pbCover.Image, window.pbCover.Image)
+        window.Close()
+
+        SelectOnly("Test Show Season 1")
+        f.lvMovies_SelectedIndexChanged(Nothing, Nothing)
+        Assert.Equal("# of Episodes", f.lblEpisodes.Text)
+        Assert.Equal("3", f.tbEpisode.Text)
+    End Sub
+
 End Class
