@@ -196,16 +196,19 @@ Public Class FileJobsTests
     End Sub
 
     <Fact>
-    Public Sub ValidateLocations_ReportsAMissingFile()
+    Public Sub ValidateLocations_RepointsMAndLToK_AndReportsAMissingFile()
         Dim dir As String = Fresh()
         Dim f As mainForm = Library(dir)
         File.Delete(dir & "EPISODE9.M4V")
+        LVItoIDX(Entry("Test Movie").Tag).apd.Filename = "m:\Movies\MOVIE.M4V"
 
         f.mnuValidateLocations.PerformClick()
+        Reopen()
 
         Assert.Contains(dir & "EPISODE9.M4V doesn't exist for Test Show Season 1 Episode 9", Status())
-        Assert.DoesNotContain("MOVIE.M4V doesn't exist", Status())
+        Assert.DoesNotContain("EPISODE2.M4V doesn't exist", Status())
         Assert.Contains("Validation complete", Status())
+        Assert.Equal("K:\MOVIES\MOVIE.M4V", LVItoIDX(Entry("Test Movie").Tag).apd.Filename)
     End Sub
 
 End Class
