@@ -1,8 +1,5 @@
 Option Compare Text
 
-Imports System.IO
-Imports System.Net
-
 ''' <summary>
 ''' Fetches a page of tagged text, such as &lt;Version&gt;210&lt;/Version&gt;&lt;RTF&gt;...&lt;/RTF&gt;, and
 ''' steps through its elements: each Read gives the next element's tag and the text that follows it.
@@ -17,9 +14,9 @@ Friend Class getWebPage
 
     Friend Sub New(ByVal url As String)
         Try
-            Dim request As WebRequest = WebRequest.Create(url)
+            Dim request As Net.WebRequest = Net.WebRequest.Create(url)
             request.Method = "GET"
-            Using response As WebResponse = request.GetResponse, sr As New StreamReader(response.GetResponseStream)
+            Using response As Net.WebResponse = request.GetResponse, sr As New IO.StreamReader(response.GetResponseStream)
                 page = sr.ReadToEnd
             End Using
             valid = True

@@ -230,9 +230,10 @@ Public Class DialogTests
     Public Sub Print_GoesOnToANewPageWhenAPageIsFull_InEachListingType()
         Dim f As mainForm = Library()
         printFont = New Font("Arial", 12)
+        Dim itemCount As Reflection.FieldInfo = f.GetType().GetField("printItemCount", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         For Each type As listingType In {listingType.singleLine, listingType.summary, listingType.detailed}
             printListingType = type
-            f.GetType().GetField("printItemCount", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f, 0)
+            itemCount.SetValue(f, 0)
             Dim pages As Integer = 0
             Dim page As Printing.PrintPageEventArgs
             Do
@@ -242,7 +243,7 @@ Public Class DialogTests
             Loop While page.HasMorePages AndAlso pages < 10
 
             Assert.InRange(pages, 2, f.lvMovies.Items.Count)
-            Assert.Equal(f.lvMovies.Items.Count, CInt(f.GetType().GetField("printItemCount", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+            Assert.Equal(f.lvMovies.Items.Count, CInt(itemCount.GetValue(f)))
         Next
     End Sub
 
