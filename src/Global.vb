@@ -544,9 +544,13 @@ Module [Global]
                 idxshow.apd = idx.apd.Clone()
                 idxshow.apd.TVEpisode = 1
                 idxshow.apd.Title = idx.apd.TVShow
-                idxshow.apdOffset = idx.apdOffset
                 idxshow.flags = idx.flags
                 idxshow.apd.VirtualTVShow = True
+                ' the season gets a record of its own, as ReadIndex gives it
+                idxshow.apd.WriteAtEnd(bwDB)
+                idxshow.apdOffset = idxshow.apd.offset
+                idxshow.apdLength = GetSizeOfAPD(idxshow.apd)
+                idxshow.status = IDXStatus.dirty
 
                 idxshow.key = CreateIDXKey(idxshow.apd, True)
                 idxshow.displayName = CreateIDXDisplayName(idxshow.key)
@@ -1517,6 +1521,10 @@ Module [Global]
                             oapd.flags = 255
                             database.Add(oapd)
                         End If
+                    ElseIf origAPD.TVEpisode = 0 Then
+                        ' the season's own record: its entry is made again from the episodes
+                        origAPD = New APData
+                        Continue While
                     End If
                 End If
 
@@ -2009,6 +2017,8 @@ Module [Global]
                     zed.tbTitle.Text = apd.Title
                     zed.tbFileName.Text = apd.Filename
                     If zed.ShowDialog() = DialogResult.OK Then
+                        ' read in full, so SaveDatabase writes the number rather than reading the record again
+                        apd.ReadAt(brDB, apd.offset, True)
                         apd.TVEpisode = zed.tbEpisode.Text
                         zedAdded = True
                     End If

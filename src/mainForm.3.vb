@@ -436,6 +436,8 @@ Partial Public Class mainForm
           Me.Text = "MovieLibrary - " & DisplayDBName
         End If
       End If
+      ' A cancel at the top folder returns with cancel still set.
+      cancel = False
       unattended = lastUnattended
     End Sub
 

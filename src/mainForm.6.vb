@@ -115,13 +115,13 @@ Partial Public Class mainForm
             LogStatus("Filename is blank, use Refresh from file", EventLogEntryType.Information)
             Return
         Else
-            idx.apd = ReadAP(NormalizeFileName(idx.apd, False))
-            ' If ReadAP returns Nothing, the record is not marked dirty and RefreshMovie is
-            ' skipped.
-            If Not idx.apd Is Nothing Then
+            Dim apd As APData = ReadAP(NormalizeFileName(idx.apd, False))
+            ' If ReadAP returns Nothing, the record is not marked dirty, RefreshMovie is
+            ' skipped and the entry keeps its own details.
+            If Not apd Is Nothing Then
                 IDXDirty = True
                 idx.status = IDXStatus.dirty
-                RefreshMovie(idx.apd, idx, True)
+                RefreshMovie(apd, idx, True)
             End If
         End If
 

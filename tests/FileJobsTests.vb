@@ -105,16 +105,17 @@ Public Class FileJobsTests
                                           If Status().Contains("New file:") Then f.mnuCancel.PerformClick()
                                       End Sub
         AddHandler f.lbStatus.SelectedIndexChanged, handler
-        Dim total As Integer
         Try
-            total = CInt(CallPrivate(f, "GetNewMovies", dir & "IN"))
+            WhenAsked("Browse For Folder", "OK", dir & "IN")
+            f.mnuImportFolder.PerformClick()
         Finally
             RemoveHandler f.lbStatus.SelectedIndexChanged, handler
         End Try
-        Assert.Equal(1, total)
+        Assert.Contains("Added 1 files", Status())
 
-        cancel = False
-        Assert.Equal(2, CInt(CallPrivate(f, "GetNewMovies", dir & "IN")))
+        WhenAsked("Browse For Folder", "OK", dir & "IN")
+        f.mnuImportFolder.PerformClick()
+        Assert.Contains("Added 2 files", Status())
         Assert.Equal(3, index.Cast(Of IDXData)().Count(Function(i) i.key.StartsWith("0") OrElse i.key.StartsWith("1")))
     End Sub
 

@@ -10,11 +10,16 @@ Imports System.Reflection
 Module Helpers
     Friend ReadOnly DataDir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
 
-    ''' <summary>The main window as the program reaches it: the default instance of this thread.</summary>
+    ''' <summary>
+    ''' The main window as the program reaches it: the default instance of this thread, with the
+    ''' window of the form made before its list's. Under Mono a form shown without a window raises
+    ''' Load before the form counts as made on this thread, so a load thread started there could see
+    ''' the form needing no Invoke while its list needs one, and LVClear would call itself forever.
+    ''' </summary>
     Friend Function MainWindow() As mainForm
         Dim f As mainForm = MovieLibrary.My.MyProject.Forms.mainForm
         theForm = f
-        If f.lvMovies.Handle = IntPtr.Zero Then Throw New InvalidOperationException("The list has no window.")
+        If f.Handle = IntPtr.Zero OrElse f.lvMovies.Handle = IntPtr.Zero Then Throw New InvalidOperationException("The window was not made.")
         Return f
     End Function
 

@@ -115,6 +115,11 @@ Public Class ListTests
         LVItoIDX(Entry("Test Movie").Tag).apd.Genre = "Changed"
         CallPrivate(f, "cmnuRefresh_Click", f, EventArgs.Empty)
         Assert.Equal("Drama", LVItoIDX(Entry("Test Movie").Tag).apd.Genre)
+        File.Move(dir & "MOVIE.M4V", dir & "AWAY.M4V")
+        CallPrivate(f, "cmnuRefresh_Click", f, EventArgs.Empty)
+        Assert.Contains("could not be opened", Status())
+        Assert.Equal("Drama", LVItoIDX(Entry("Test Movie").Tag).apd.Genre)
+        File.Move(dir & "AWAY.M4V", dir & "MOVIE.M4V")
 
         File.Copy(dir & "MOVIE.M4V", dir & "OTHER.M4V")
         WhenAsked("Open Movie File", "Open", dir & "OTHER.M4V")

@@ -19,7 +19,8 @@ Public Class StartAndDatabaseTests
         Dim f As mainForm = MainWindow()
         f.Show()
         Dim waited As Integer = 0
-        While Not DBLoadComplete AndAlso waited < 1000
+        ' The load thread ends before the test does, so it never reaches the next test's window.
+        While (Not DBLoadComplete OrElse tFill.IsAlive) AndAlso waited < 1000
             Application.DoEvents()
             Thread.Sleep(10)
             waited += 1
@@ -124,6 +125,13 @@ Public Class StartAndDatabaseTests
         Assert.True(File.Exists(dir & "REBUILD.idx"))
         Assert.Equal({"Test Movie", "Test Show Season 1"}, Listed().OrderBy(Function(s) s))
         Assert.Equal(3, SeasonCount())
+
+        ' Exit keeps the typed number in the record, so the next rebuild does not ask again.
+        SaveDatabase()
+        Dim typed As IDXData = index.Cast(Of IDXData)().First(Function(i) i.apd IsNot Nothing AndAlso i.apd.Title = "Episode 0")
+        Dim record As New APData
+        record.ReadAt(brDB, typed.apdOffset)
+        Assert.Equal(10, record.TVEpisode)
     End Sub
 
     <Fact>

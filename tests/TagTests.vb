@@ -44,6 +44,21 @@ Public Class TagTests
         Assert.Contains("NOTMOVIE.MP4 could not be opened.", Status())
         Assert.Contains("NOTMOVIE.MP4 is not a valid movie file.", Status())
         Assert.Equal(3, index.Count)
+
+        ' The season keeps a record of its own over two saves, and each episode keeps its own.
+        Reopen()
+        IDXDirty = True
+        Reopen()
+        Dim season As IDXData = index(GetVirtTVShowIndex("Test Show", "1"))
+        CheckAPD(season)
+        Assert.Equal("Test Show", season.apd.Title)
+        Dim records As New List(Of String)
+        For Each episode As IDXData In index.Cast(Of IDXData)().Where(Function(i) i.key.StartsWith("1"))
+            Dim record As New APData
+            record.ReadAt(brDB, episode.apdOffset)
+            records.Add(record.Title & " " & record.TVEpisode)
+        Next
+        Assert.Equal({"Episode 2 2", "Episode 9 9"}, records.OrderBy(Function(r) r))
     End Sub
 
 End Class
