@@ -20,7 +20,7 @@ Public Class StartAndDatabaseTests
         f.Show()
         Dim waited As Integer = 0
         ' The load thread ends before the test does, so it never reaches the next test's window.
-        While (Not DBLoadComplete OrElse tFill.IsAlive) AndAlso waited < 1000
+        While tFill.IsAlive AndAlso waited < 1000
             Application.DoEvents()
             Thread.Sleep(10)
             waited += 1
