@@ -77,7 +77,7 @@ Partial Public Class APData
     SyncLock [Global].syncAPDPos
       Try
         br.BaseStream.Seek(offset, IO.SeekOrigin.Begin)
-        Read(br, fullRead)
+        Return Read(br, fullRead)
       Catch ex0 As ObjectDisposedException
         Return False
       Catch ex As Exception
@@ -285,6 +285,7 @@ Partial Public Class APData
 
     apd2.ShortDescription = ShortDescription
     apd2.LongDescription = LongDescription
+    apd2.duration = duration
 
     apd2.HD = HD
     apd2.CNID = CNID

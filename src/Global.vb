@@ -179,8 +179,8 @@ Module [Global]
                                               New knownRatingsData("nz-movie|R15|350|", "R15"),
                                               New knownRatingsData("nz-movie|R16|375|", "R16"),
                                               New knownRatingsData("nz-movie|R18|400|", "R18"),
-                                              New knownRatingsData("nz-movie|R|500", "R (NZ)"),
-                                              New knownRatingsData("nz-movie|R|UNRATED|900", "UNRATED (NZ)"),
+                                              New knownRatingsData("nz-movie|R|500|", "R (NZ)"),
+                                              New knownRatingsData("nz-movie|UNRATED|900|", "UNRATED (NZ)"),
                                               New knownRatingsData("nz-tv|G|200|", "G (NZ-TV)"),
                                               New knownRatingsData("nz-tv|PGR|400|", "PGR"),
                                               New knownRatingsData("nz-tv|AO|600|", "AO"),
@@ -565,16 +565,16 @@ Module [Global]
                 If refreshing = False Then
                     ' need to increment the episode count
 
-                    idx = index(idxShowIdx)
+                    Dim idxSeason As IDXData = index(idxShowIdx)
 
-                    idx.apd.TVEpisode = idx.apd.TVEpisode + 1
-                    idx.status = IDXStatus.dirty
+                    idxSeason.apd.TVEpisode = idxSeason.apd.TVEpisode + 1
+                    idxSeason.status = IDXStatus.dirty
 
                     If Not allSeasonEpisodes Then
-                        Dim lv As ListViewItem = GetLVI(idx)
+                        Dim lv As ListViewItem = GetLVI(idxSeason)
 
                         If Not (lv Is Nothing) Then
-                            lv.Tag = idx
+                            lv.Tag = idxSeason
                         End If
                     End If
                 End If
@@ -866,7 +866,10 @@ Module [Global]
 
             Else
                 idxEntry = IdxContainsKey(key)
-                If idxEntry = -1 Then LogStatus("Bad key for file " & fn & " = " & key, EventLogEntryType.Information)
+                If idxEntry = -1 Then
+                    LogStatus("Bad key for file " & fn & " = " & key, EventLogEntryType.Information)
+                    Exit Sub
+                End If
             End If
 
             idx = index(idxEntry)
@@ -1330,7 +1333,6 @@ Module [Global]
             End If
 
             FillLV()
-            dontSave = False
         Else
             LogError("Database " & DBName & " does not exist. Please open or create a database.")
             loadComplete = True
@@ -1405,6 +1407,7 @@ Module [Global]
                         oldidx.status = IDXStatus.free
                         oldidx.key = UpdateIDXKey(oldidx)
                         AddIndex(oldidx, True)
+                        AddIndex(idx)
                     Else
                         AddIndex(idx)
                     End If
@@ -1572,6 +1575,9 @@ Module [Global]
             If ex.Message.Contains("because it is being used by another process.") Then
                 LogError("Could not open database.  Is another copy of MovieLibrary or MetaX running?")
                 mainForm.Close()
+                dontSave = True
+            Else
+                LogError("Error reading database.  Error = " & ex.Message)
                 dontSave = True
             End If
 
@@ -1847,9 +1853,9 @@ Module [Global]
 #Region "read movie genres"
     Friend Sub ReadGenres()
 
-        Try
+        Dim reader As StreamReader = Nothing
 
-            Dim reader As StreamReader = Nothing
+        Try
 
             Dim fullPath As String
 
@@ -1879,6 +1885,7 @@ Module [Global]
             End If
         Catch ex As Exception
             LogError("Could not read user genres database. " & ex.Message)
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
     End Sub
@@ -2482,7 +2489,7 @@ Module [Global]
         If Not DateTime.TryParse(fields(5), date1) Then
             If IsNumeric(fields(5)) Then
                 Dim yr = CInt(fields(5))
-                If yr > 1900 AndAlso yr < 2015 Then
+                If yr > 1900 AndAlso yr <= DateTime.MaxValue.Year Then
                     date1 = New DateTime(yr, 9, 9)
                 Else
                     date1 = New DateTime(2009, 9, 9)
@@ -2741,10 +2748,14 @@ Module [Global]
         Else
             Return s
         End If
-        ca2(j) = (ca(x))
-        ca2(j + 1) = (ca(x + 1))
+        ' what follows the last sequence is copied as it is: none, one or two characters
+        While x < s.Length
+            ca2(j) = ca(x)
+            j += 1
+            x += 1
+        End While
 
-        Return New String(ca2)
+        Return New String(ca2, 0, j)
     End Function
 #End Region
 
@@ -2956,8 +2967,12 @@ Module [Global]
 
             Dim bm As Bitmap
 
-            bm = New Bitmap(memStream)
-            apd.Cover = bm
+            Try
+                bm = New Bitmap(memStream)
+                apd.Cover = bm
+            Catch ex As Exception
+                LogError("Couldn't read cover art for " & s)
+            End Try
 
             bm = Nothing
             memStream = Nothing
@@ -3363,9 +3378,9 @@ Module [Global]
                     idx = index(entry)
                     If IsSeasonEpisode(selIDX, idx) Then
                         If val = 1 Then
-                            idx.flags = selIDX.flags Or (1 << i)
+                            idx.flags = idx.flags Or (1 << i)
                         Else
-                            idx.flags = selIDX.flags And Not (1 << i)
+                            idx.flags = idx.flags And Not (1 << i)
                         End If
                         idx.status = IDXStatus.dirty
                         AddIndex(idx, True)

@@ -17,7 +17,7 @@ Module MP4V2Wrapper
         ''' Title and duration are ignored, so two entries with the same number compare as equal.
         ''' </summary>
         Public Function CompareTo(ByVal x As Object) As Integer Implements IComparable.CompareTo
-            Dim comp As chapterData = DirectCast(x, chapterData)
+            Dim comp As VBChapterData = DirectCast(x, VBChapterData)
 
             If number > comp.number Then Return 1
             If number < comp.number Then Return -1
@@ -380,20 +380,22 @@ Module MP4V2Wrapper
     End Sub
 
     <DllImport("MP4V2VBWrapper.dll", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
-    Friend Function VBMP4GetChapterData(file As IntPtr) As String
+    Friend Function VBMP4GetChapterData(file As IntPtr) As IntPtr
     End Function
 
     ''' <summary>
     ''' The chapters of an open file, numbered from 1, each with its title and duration; Nothing
     ''' when it has none. VBMP4GetChapterData gives a line for each chapter: its duration in the
-    ''' time scale's units, a tab, then its title.
+    ''' time scale's units, a tab, then its title. The text stays the library's, which
+    ''' VBMP4FreeChapterData lets go once it is copied.
     ''' </summary>
     Friend Function GetChapterData(file As IntPtr) As VBChapterData()
         Dim ci As New VBChapterInfo
         VBMP4GetChapterInfo(file, ci)
         If ci.numSamples <= 0 OrElse ci.timeScale <= 0 Then Return Nothing
 
-        Dim lines() As String = VBMP4GetChapterData(file).Split(ControlChars.Lf)
+        Dim lines() As String = Marshal.PtrToStringAnsi(VBMP4GetChapterData(file)).Split(ControlChars.Lf)
+        VBMP4FreeChapterData()
         Dim chapters(ci.numSamples - 1) As VBChapterData
         For i As Integer = 0 To ci.numSamples - 1
             Dim fields() As String = lines(i).Split(New Char() {ControlChars.Tab}, 2)

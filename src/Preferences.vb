@@ -37,10 +37,12 @@ Public Class Preferences
         tbFlag3.Text = flagLabels(6)
         tbFlag4.Text = flagLabels(7)
         ' Custom labels follow the four fixed items, so list index i matches bit i of defaultFlag.
-        If Not flagLabels(4) Is Nothing Then lbFlags.Items.Add(flagLabels(4))
-        If Not flagLabels(5) Is Nothing Then lbFlags.Items.Add(flagLabels(5))
-        If Not flagLabels(6) Is Nothing Then lbFlags.Items.Add(flagLabels(6))
-        If Not flagLabels(7) Is Nothing Then lbFlags.Items.Add(flagLabels(7))
+        ' An unset label before the last set one keeps its place as an empty item.
+        Dim lastLabel As Integer = Array.FindLastIndex(flagLabels, Function(l) l IsNot Nothing)
+        If lastLabel >= 4 Then lbFlags.Items.Add(flagLabels(4) & "")
+        If lastLabel >= 5 Then lbFlags.Items.Add(flagLabels(5) & "")
+        If lastLabel >= 6 Then lbFlags.Items.Add(flagLabels(6) & "")
+        If lastLabel >= 7 Then lbFlags.Items.Add(flagLabels(7) & "")
         If flagKeys(4) Then tbKey1.Text = ChrW(flagKeys(4))
         If flagKeys(5) Then tbKey2.Text = ChrW(flagKeys(5))
         If flagKeys(6) Then tbKey3.Text = ChrW(flagKeys(6))

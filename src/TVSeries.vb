@@ -75,7 +75,9 @@ Public Class TVSeries
 
             Me.lblDuration.Text = idx.apd.duration.ToString()
             Me.lblEpNum.Text = idx.apd.TVEpisode
+            decoding = True
             Me.tbFilename.Text = idx.apd.Filename
+            decoding = False
             Me.tbShortDesc.Text = idx.apd.ShortDescription
             Me.lblEpID.Text = idx.apd.TVEpisodeID
             Me.lblTitle.Text = idx.apd.Title
@@ -420,11 +422,10 @@ Public Class TVSeries
     End Sub
 
     ''' <summary>
-    ''' This also runs when selecting an episode fills the box, so each single selection marks that
-    ''' record dirty and saves it through AddIndex, not only typed edits.
+    ''' Typed edits go into the selected record; filling the box on selection (decoding) does not.
     ''' </summary>
     Private Sub tbFilename_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbFilename.TextChanged
-        If lvEpisodes.SelectedIndices.Count() = 1 Then
+        If Not decoding AndAlso lvEpisodes.SelectedIndices.Count() = 1 Then
             idx = LVItoIDX(Me.lvEpisodes.SelectedItems.Item(0).Tag)
             CheckAPD(idx, True)
             idx.apd.Filename = tbFilename.Text

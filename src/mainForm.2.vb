@@ -88,7 +88,7 @@ Partial Public Class mainForm
         img5 = New Bitmap(strm9)
         strm9.Close()
         gr = Me.CreateGraphics()
-        gr.DrawImage(img4, 0, 0)
+        gr.DrawImage(img5, 0, 0)
 
 
         Dim img6 As Bitmap
@@ -97,7 +97,7 @@ Partial Public Class mainForm
         img6 = New Bitmap(strm10)
         strm10.Close()
         gr = Me.CreateGraphics()
-        gr.DrawImage(img4, 0, 0)
+        gr.DrawImage(img6, 0, 0)
 
         Dim img7 As Bitmap
         Dim strm11 As Stream
@@ -105,7 +105,7 @@ Partial Public Class mainForm
         img7 = New Bitmap(strm11)
         strm11.Close()
         gr = Me.CreateGraphics()
-        gr.DrawImage(img4, 0, 0)
+        gr.DrawImage(img7, 0, 0)
 
         ' Each image is added at the position that matches its key. Index 0 is Watched, 1
         ' DontWatch, 2 WatchSoon, 3 New, and 4 to 7 are Opt1 to Opt4. Reordering these lines

@@ -22,6 +22,14 @@ Partial Public Class mainForm
     ''' reach the file.
     ''' </summary>
     Private Sub mainForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+      ' The loader gets one second to finish before being aborted, before the streams it reads
+      ' are saved and closed. A load still unfinished at FormClosing keeps dontSave set.
+      If (tFill IsNot Nothing) Then                                                               'Defend against running thread
+        If (tFill.IsAlive) Then
+          Thread.Sleep(1000)
+          tFill.Abort()
+        End If
+      End If
       If (DBName IsNot Nothing) AndAlso (Not dontSave) Then Call SaveDatabase()                   'Save the database and flush buffers 
       If (Not bwDB Is Nothing) Then bwDB.Close()
       If (Not brDB Is Nothing) Then brDB.Close()
@@ -33,13 +41,6 @@ Partial Public Class mainForm
         SaveSetting("Preferences", "Width", Me.Width.ToString)
         SaveSetting("Preferences", "Top", Me.Top.ToString)
         SaveSetting("Preferences", "Left", Me.Left.ToString)
-      End If
-      ' The loader gets one second to finish before being aborted.
-      If (tFill IsNot Nothing) Then                                                               'Defend against running thread
-        If (tFill.IsAlive) Then
-          Thread.Sleep(1000)
-          tFill.Abort()
-        End If
       End If
     End Sub
 
@@ -69,11 +70,8 @@ Partial Public Class mainForm
           End If
         End While
         ' The current database is saved before its streams close, because the new file replaces
-        ' them.
+        ' them. They close only after the checks below, so a No or a failed delete keeps it open.
         SaveDatabase()
-        If (Not bwDB Is Nothing) Then bwDB.Close()
-        If (Not brDB Is Nothing) Then brDB.Close()
-        If (Not fsDB Is Nothing) Then fsDB.Close()
         If (System.IO.File.Exists(ofDialog.FileName)) Then                'Existing file.  Delete it
           If (MsgBox("File " & ofDialog.FileName & " already exists.  Delete it?", MsgBoxStyle.YesNo) = MsgBoxResult.No) Then
             Exit Sub
@@ -96,6 +94,9 @@ Partial Public Class mainForm
             Exit Sub
           End Try
         End If
+        If (Not bwDB Is Nothing) Then bwDB.Close()
+        If (Not brDB Is Nothing) Then brDB.Close()
+        If (Not fsDB Is Nothing) Then fsDB.Close()
         Try                                                               'Create empty file for new database
           ' CreateNew throws if the file exists, which is why both files are deleted first.
           fsDB = New IO.FileStream(ofDialog.FileName, IO.FileMode.CreateNew, IO.FileAccess.ReadWrite)
@@ -109,6 +110,7 @@ Partial Public Class mainForm
           bwDB.Write(diskMark)                                            'Mark the file closed
         Catch ex As Exception
           LogError("Could not create empty database " & ofDialog.FileName & ".  Error = " & ex.Message)
+          Exit Sub
         End Try
         decoding = True
         lvMovies.Items.Clear()
@@ -234,12 +236,19 @@ Partial Public Class mainForm
           End If
         Next
 
+        bwTemp.Seek(4, SeekOrigin.Begin)                                    'Number of movies written
+        bwTemp.Write(idxTemp.Count)
+        bwTemp.Seek(0, SeekOrigin.End)
         ' A zero byte after the entries matches the closed mark written by mnuNew_Click.
         bwTemp.Write(CByte(0))                                              'Mark database closed
         bwTemp.Close()                                                      'Commit all buffers
         fsTemp.Close()
       Catch ex As Exception
-        If (File.Exists(t)) Then File.Delete(t)
+        Try
+          fsTemp.Close()                                                    'Let go of the file, or it can't be deleted
+          If (File.Exists(t)) Then File.Delete(t)
+        Catch ex2 As Exception
+        End Try
         LogError("Failed creating new database.  Error = " & ex.Message & ex.StackTrace)
         Exit Sub
       Finally
@@ -247,10 +256,9 @@ Partial Public Class mainForm
         If (fsTemp IsNot Nothing) Then fsTemp.Close()
       End Try
       Try
-        ' The new file takes the current file's access list plus Everyone full control. This is
-        ' read before the live streams are closed.
+        ' The new file takes the current file's access list. This is read before the live streams
+        ' are closed.
         Dim fsr As FileSecurity = File.GetAccessControl(DBName)           'Get access control list for current file
-        fsr.AddAccessRule(New FileSystemAccessRule("Everyone", FileSystemRights.FullControl, AccessControlType.Allow))
         File.SetAccessControl(t, fsr)                                     'Copy to the new file
       Catch ex As Exception
         LogStatus("Could not copy the access list of " & DBName & ".  Error = " & ex.Message)
@@ -268,6 +276,7 @@ Partial Public Class mainForm
         System.IO.File.Move(t, DBName)
       Catch ex As Exception
         LogError("Failed renaming temporary file " & t & " to " & DBName)
+        Exit Sub
       End Try
       Try
         ' Same scheme for the index: home.idx becomes home.idx.old, one key per line in idxTemp
@@ -399,14 +408,12 @@ Partial Public Class mainForm
         Application.DoEvents()
         If (cancel) Then                                                  'Stop if canceled
           mnuCancel.Visible = False
-          cancel = False
           Exit For
         End If
         total = total + GetNewMovies(fileName)
       Next
-      ' Clears cancel so a later import is not stopped at once.
+      ' cancel stays set for the calling levels; mnuImportFolder_Click clears it at the end.
       mnuCancel.Visible = False
-      cancel = False
       Return total
     End Function
 
@@ -436,7 +443,7 @@ Partial Public Class mainForm
           Me.Text = "MovieLibrary - " & DisplayDBName
         End If
       End If
-      ' A cancel at the top folder returns with cancel still set.
+      ' A cancel returns from every level with cancel still set, so a later import starts fresh.
       cancel = False
       unattended = lastUnattended
     End Sub

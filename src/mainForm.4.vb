@@ -181,10 +181,9 @@ Partial Public Class mainForm
                 ExportTab(F.FileName)
             End If
 
-
+            LogStatus("Export complete.", EventLogEntryType.Information)
         End If
 
-        LogStatus("Export complete.", EventLogEntryType.Information)
 
     End Sub
 
@@ -613,7 +612,6 @@ Partial Public Class mainForm
         F.Title = "List of files to refresh"
 
         If F.ShowDialog = Windows.Forms.DialogResult.OK Then
-            refreshing = True
             fD.Description = "Select Root Directory for finding files"
             If fD.ShowDialog = Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
@@ -625,6 +623,7 @@ Partial Public Class mainForm
                 LogError("Could not open " & F.FileName & ".")
                 Exit Sub
             End Try
+            refreshing = True
 
             nextIndex = sr.ReadLine()
             lvMovies.Items.Clear()

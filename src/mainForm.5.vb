@@ -85,7 +85,7 @@ Partial Public Class mainForm
 				If prefWindow.tbKey1.Text <> "" Then flagKeys(4) = AscW(prefWindow.tbKey1.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt1.Visible = True
 				SaveSetting("Preferences", "Label1", prefWindow.tbFlag1.Text)
-				SaveSetting("Preferences", "Key1", prefWindow.tbKey1.Text)
+				If prefWindow.tbKey1.Text <> "" Then SaveSetting("Preferences", "Key1", prefWindow.tbKey1.Text)
 			Else
 				' An empty label removes the flag completely: the menu item is hidden, both slots
 				' are cleared and the stored settings are deleted.
@@ -100,7 +100,7 @@ Partial Public Class mainForm
 				If prefWindow.tbKey2.Text <> "" Then flagKeys(5) = AscW(prefWindow.tbKey2.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt2.Visible = True
 				SaveSetting("Preferences", "Label2", prefWindow.tbFlag2.Text)
-				SaveSetting("Preferences", "Key2", prefWindow.tbKey2.Text)
+				If prefWindow.tbKey2.Text <> "" Then SaveSetting("Preferences", "Key2", prefWindow.tbKey2.Text)
 			Else
 				cmnuOpt2.Visible = False
 				flagLabels(5) = Nothing
@@ -113,7 +113,7 @@ Partial Public Class mainForm
 				If prefWindow.tbKey3.Text <> "" Then flagKeys(6) = AscW(prefWindow.tbKey3.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt3.Visible = True
 				SaveSetting("Preferences", "Label3", prefWindow.tbFlag3.Text)
-				SaveSetting("Preferences", "Key3", prefWindow.tbKey3.Text)
+				If prefWindow.tbKey3.Text <> "" Then SaveSetting("Preferences", "Key3", prefWindow.tbKey3.Text)
 			Else
 				flagLabels(6) = Nothing
 				flagKeys(6) = Nothing
@@ -126,7 +126,7 @@ Partial Public Class mainForm
 				If prefWindow.tbKey4.Text <> "" Then flagKeys(7) = AscW(prefWindow.tbKey4.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt4.Visible = True
 				SaveSetting("Preferences", "Label4", prefWindow.tbFlag4.Text)
-				SaveSetting("Preferences", "Key4", prefWindow.tbKey4.Text)
+				If prefWindow.tbKey4.Text <> "" Then SaveSetting("Preferences", "Key4", prefWindow.tbKey4.Text)
 			Else
 				flagLabels(7) = Nothing
 				flagKeys(7) = Nothing
@@ -529,6 +529,7 @@ Partial Public Class mainForm
 			ev.Graphics.DrawImage(apd.Cover, r)
 			rectBottom = r.Bottom
 		Else
+			r = New RectangleF(ev.MarginBounds.Left, yPos, 0, 0)	'no cover: text starts at the left margin
 			rectBottom = yPos
 		End If
 		' Text starts two font sizes to the right of the cover.

@@ -205,6 +205,28 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub Preferences_KeepsEachCustomFlagAtItsOwnBit_WhenAnEarlierOneIsUnset()
+        Fresh()
+        flagLabels(5) = "Later"
+        defaultFlag = 8 Or 32
+        Dim selected As List(Of String) = Nothing
+        Try
+            WhenShown(Of Preferences)(Sub(p)
+                                          selected = p.lbFlags.SelectedItems.Cast(Of String)().ToList()
+                                          p.OK_Button.PerformClick()
+                                      End Sub)
+            MainWindow().mnuPreferences.PerformClick()
+
+            Assert.Equal({"New", "Later"}, selected)
+            Assert.Equal(8 Or 32, CInt(defaultFlag))
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\GarteBex\Movie Library\" & sectionName, False)
+            flagLabels(5) = Nothing
+            MainWindow().cmnuOpt2.Visible = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Preferences_RefusesAReservedKey_AndTheSameKeyTwice()
         Fresh()
         Dim key1 As String = Nothing
@@ -237,9 +259,13 @@ Public Class DialogTests
             Dim pages As Integer = 0
             Dim page As Printing.PrintPageEventArgs
             Do
-                page = New Printing.PrintPageEventArgs(Graphics.FromImage(New Bitmap(850, 1100)), New Rectangle(50, 50, 700, 50), New Rectangle(0, 0, 850, 1100), Nothing)
+                Dim paper As New Bitmap(850, 1100)
+                page = New Printing.PrintPageEventArgs(Graphics.FromImage(paper), New Rectangle(50, 50, 700, 50), New Rectangle(0, 0, 850, 1100), Nothing)
                 CallPrivate(f, "pd_PrintPage", f, page)
+                page.Graphics.Dispose()
                 pages += 1
+                ' Nothing is printed left of the margin, an episode without a cover included.
+                Assert.DoesNotContain(Enumerable.Range(0, 50 * 1100), Function(p) paper.GetPixel(p Mod 50, p \ 50).A <> 0)
             Loop While page.HasMorePages AndAlso pages < 10
 
             Assert.InRange(pages, 2, f.lvMovies.Items.Count)

@@ -97,10 +97,12 @@ Public Class FileJobsTests
         Dim dir As String = Fresh()
         Dim f As mainForm = MainWindow()
         NewDatabase(dir & "CANCEL.MXA")
-        Directory.CreateDirectory(dir & "IN/SUB")
-        Copy("MOVIE.M4V", dir & "IN/")
-        Copy("EPISODE2.M4V", dir & "IN/")
-        Copy("EPISODE9.M4V", dir & "IN/SUB/")
+        ' Two folders deep on both sides, so a cancel in one stops the other too, whichever comes first.
+        Directory.CreateDirectory(dir & "IN/A/B")
+        Directory.CreateDirectory(dir & "IN/C/D")
+        Copy("MOVIE.M4V", dir & "IN/A/B/")
+        Copy("EPISODE2.M4V", dir & "IN/A/B/")
+        Copy("EPISODE9.M4V", dir & "IN/C/D/")
         Dim handler As EventHandler = Sub()
                                           If Status().Contains("New file:") Then f.mnuCancel.PerformClick()
                                       End Sub
@@ -168,7 +170,9 @@ Public Class FileJobsTests
 
         MLDroid = True
         AddMovie(Copy("EPISODE10.M4V", dir))
-        Assert.Equal(2, File.ReadAllLines(MLDroidFileName).Length)
+        lines = File.ReadAllLines(MLDroidFileName)
+        Assert.Equal(2, lines.Length)
+        Assert.StartsWith("Episode 10" & vbTab, lines(1))
     End Sub
 
     <Fact>
@@ -194,6 +198,13 @@ Public Class FileJobsTests
         f.mnuRefreshValidation.PerformClick()
         Assert.Equal({dir & "LOST"}, Listed())
         Assert.Contains(index.Cast(Of IDXData)(), Function(i) i.apd IsNot Nothing AndAlso i.apd.Filename = dir & "MOVED/NOTAGS.MP4")
+
+        ' A refresh left at its folder dialog runs no further: the next import takes the default flag.
+        WhenAsked("List of files to refresh", "Open", dir & "CHECK.LST")
+        WhenAsked("Browse For Folder", "Cancel")
+        f.mnuRefreshValidation.PerformClick()
+        AddMovie(Copy("EPISODE2.M4V", dir))
+        Assert.Equal(defaultFlag, LVItoIDX(Entry("Test Show Season 1").Tag).flags)
     End Sub
 
     <Fact>

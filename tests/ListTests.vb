@@ -24,10 +24,14 @@ Public Class ListTests
         Press(f, Keys.Space)
         Assert.Equal(16, CInt(LVItoIDX(Entry("Test Movie").Tag).flags))
 
+        ' A flag set on the season reaches each episode, which keeps its own custom flag.
+        Dim episodes As List(Of Integer) = GetAllEpisodes(LVItoIDX(Entry("Test Show Season 1").Tag)).Cast(Of Integer)().ToList()
+        Dim kids As IDXData = index(episodes(0))
+        kids.flags = CByte(kids.flags Or 16)
+        index(episodes(0)) = kids
         SelectOnly("Test Show Season 1")
         Press(f, Keys.W)
-        Dim season As IDXData = LVItoIDX(Entry("Test Show Season 1").Tag)
-        Assert.All(GetAllEpisodes(season).Cast(Of Integer)(), Sub(i) Assert.Equal(1, CInt(CType(index(i), IDXData).flags)))
+        Assert.Equal({1 Or 16, 1, 1}, episodes.Select(Function(i) CInt(CType(index(i), IDXData).flags)))
         flagKeys(4) = 0
     End Sub
 
@@ -134,8 +138,10 @@ Public Class ListTests
     <Fact>
     Public Sub Selecting_FillsTheThreeTabs_AndEnlargeShowsTheCoverInItsOwnWindow()
         Dim f As mainForm = Library(False)
+        LVItoIDX(Entry("Test Movie").Tag).apd.Title = "Test Movieâ€™"
         SelectOnly("Test Movie")
         f.lvMovies_SelectedIndexChanged(Nothing, Nothing)
+        Assert.Equal("Test Movie'", f.tbTitle.Text)
         Assert.Equal("Drama", f.tbGenre.Text)
         Assert.Equal("Dee Rector", f.tbDirector.Text)
         Assert.Equal({"Opening", "Middle", "Ending"}, f.dgvChapters.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(1).Value)))

@@ -42,6 +42,14 @@ Public Class StartAndDatabaseTests
         dontSave = True
         loadComplete = True
 
+        ' Keeping an existing file leaves the open database in use.
+        File.WriteAllText(dir & "TAKEN.MXA", "taken")
+        WhenAsked("Create Movie Database", "Open", dir & "TAKEN.MXA")
+        WhenAsked("MovieLibrary", "No")
+        f.mnuNew.PerformClick()
+        AddMovie(Copy("EPISODE2.M4V", dir))
+        Assert.Equal({"Test Movie", "Test Show Season 1"}, Listed())
+
         WhenAsked("Create Movie Database", "Open", dir & "SECOND.MXA")
         f.mnuNew.PerformClick()
         AddMovie(Copy("MOVIE.M4V", dir))
@@ -95,6 +103,13 @@ Public Class StartAndDatabaseTests
         Assert.Equal(2, Listed().Count)
         CheckAPD(Entry("Test Show Season 1").Tag, True)
         Assert.Equal(2, SeasonCount())
+
+        ' A key found twice in the index keeps the later line's entry.
+        CloseDatabase()
+        File.AppendAllLines(dir & "NEW.idx", {File.ReadAllLines(dir & "NEW.idx").First(Function(l) l.StartsWith("0"))})
+        MainWindow().lvMovies.Items.Clear()
+        ReadDatabase()
+        Assert.Contains("Test Movie", Listed())
     End Sub
 
     <Fact>
@@ -130,8 +145,23 @@ Public Class StartAndDatabaseTests
         SaveDatabase()
         Dim typed As IDXData = index.Cast(Of IDXData)().First(Function(i) i.apd IsNot Nothing AndAlso i.apd.Title = "Episode 0")
         Dim record As New APData
-        record.ReadAt(brDB, typed.apdOffset)
+        Assert.True(record.ReadAt(brDB, typed.apdOffset))
         Assert.Equal(10, record.TVEpisode)
+        Assert.Equal(10.0, record.duration.TotalSeconds)
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseCutShort_IsReported_AndExitLeavesIt()
+        Dim dir As String = Fresh()
+        File.WriteAllBytes(dir & "CUT.MXA", {9, 0, 0, 0, 1})
+        DBName = dir & "CUT.MXA"
+        IDXName = dir & "CUT.idx"
+        dontSave = False
+
+        ReadDatabase()
+
+        Assert.Contains("Error reading database", Status())
+        Assert.True(dontSave)
     End Sub
 
     <Fact>
@@ -150,11 +180,21 @@ Public Class StartAndDatabaseTests
         f.mnuCompact.PerformClick()
 
         Assert.True(fsDB.Length < sizeBefore)
+        brDB.BaseStream.Seek(4, SeekOrigin.Begin)
+        Assert.Equal(2, brDB.ReadInt32())
         Assert.Equal({"Test Show Season 1"}, Listed())
         Assert.DoesNotContain(File.ReadAllLines(IDXName), Function(l) l.Split(ff)(4) = "1")
         SelectOnly("Test Show Season 1")
         f.lvMovies_SelectedIndexChanged(Nothing, Nothing)
         Assert.Equal("Test Show", f.tbShow.Text)
+
+        ' When the database cannot be renamed, its index is left as it was.
+        File.Delete(dir & "COMPACT.MXA.old")
+        Directory.CreateDirectory(dir & "COMPACT.MXA.old")
+        Dim indexBefore As String = File.ReadAllText(IDXName)
+        f.mnuCompact.PerformClick()
+        Assert.Contains("Failed renaming", Status())
+        Assert.Equal(indexBefore, File.ReadAllText(IDXName))
     End Sub
 
     <Fact>

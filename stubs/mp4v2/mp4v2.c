@@ -1,7 +1,8 @@
 /* Stand-in for the MP4 tag libraries libMP4V2.dll and MP4V2VBWrapper.dll, which no registry
  * serves here. It has only the calls that the program makes, and reads a file's real iTunes tags,
  * cover and chapters through libavformat. Built twice, as libMP4V2.so and libMP4V2VBWrapper.so.
- * Strings handed back are malloc'd copies: Mono's marshaller takes them over and frees them. */
+ * Strings handed back are malloc'd copies: Mono's marshaller takes them over and frees them; the
+ * chapter text is kept here until VBMP4FreeChapterData. */
 #include <stdint.h>
 #include <stdlib.h>
 #include <string.h>
@@ -136,12 +137,15 @@ void VBMP4GetChapterInfo(void *file, VBChapterInfo *ci)
     ci->duration = fc && fc->duration > 0 ? fc->duration / 1000 : 0;
 }
 
+static char *chapterText;
+
 /* One line a chapter: its duration in milliseconds, a tab, its title. */
 char *VBMP4GetChapterData(void *file)
 {
     AVFormatContext *fc = file;
     size_t size = 1, len = 0;
     char *out = calloc(1, 1);
+    free(chapterText);
     for (unsigned i = 0; fc && i < fc->nb_chapters; i++) {
         AVChapter *ch = fc->chapters[i];
         AVDictionaryEntry *t = av_dict_get(ch->metadata, "title", NULL, 0);
@@ -151,5 +155,11 @@ char *VBMP4GetChapterData(void *file)
         out = realloc(out, size);
         len += sprintf(out + len, "%lld\t%s\n", ms, title);
     }
-    return out;
+    return chapterText = out;
+}
+
+void VBMP4FreeChapterData(void)
+{
+    free(chapterText);
+    chapterText = NULL;
 }
