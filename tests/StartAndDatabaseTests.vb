@@ -33,6 +33,37 @@ Public Class StartAndDatabaseTests
     End Sub
 
     <Fact>
+    Public Sub Exit_WhileTheListIsFilling_StopsTheLoadFirst_AndSavesTheWholeIndex()
+        Dim dir As String = Fresh()
+        Dim f As mainForm = MainWindow()
+        NewDatabase(dir & "BIG.MXA")
+        AddMovie(Copy("MOVIE.M4V", dir))
+        SaveDatabase()
+        CloseDatabase()
+        Dim movie As String = File.ReadAllLines(IDXName)(0)
+        File.WriteAllLines(IDXName, Enumerable.Range(0, 20000).Select(Function(i) movie.Replace("Test Movie", "Film " & i)))
+        dontSave = False
+        f.lvMovies.Items.Clear()
+        tFill = New Thread(AddressOf ReadDatabase)
+        tFill.Start()
+        While f.lvMovies.Items.Count = 0
+            Application.DoEvents()
+        End While
+        ' The load now waits on this thread to list its next entry, while it holds the index.
+        Dim stuck As Boolean
+        Using watchdog As New Timer(Sub()
+                                        stuck = True
+                                        tFill.Abort()
+                                    End Sub, Nothing, 10000, Timeout.Infinite)
+            CallPrivate(f, "mainForm_FormClosed", f, New FormClosedEventArgs(CloseReason.UserClosing))
+        End Using
+        Application.DoEvents()
+
+        Assert.False(stuck)
+        Assert.Equal(20000, File.ReadAllLines(IDXName).Length)
+    End Sub
+
+    <Fact>
     Public Sub NewDatabase_AfterAnother_HoldsOnlyItsOwnEntries_AndExitSavesIt()
         Dim dir As String = Fresh()
         Dim f As mainForm = MainWindow()
