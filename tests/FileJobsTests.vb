@@ -103,16 +103,7 @@ Public Class FileJobsTests
         Copy("MOVIE.M4V", dir & "IN/A/B/")
         Copy("EPISODE2.M4V", dir & "IN/A/B/")
         Copy("EPISODE9.M4V", dir & "IN/C/D/")
-        Dim handler As EventHandler = Sub()
-                                          If Status().Contains("New file:") Then f.mnuCancel.PerformClick()
-                                      End Sub
-        AddHandler f.lbStatus.SelectedIndexChanged, handler
-        Try
-            WhenAsked("Browse For Folder", "OK", dir & "IN")
-            f.mnuImportFolder.PerformClick()
-        Finally
-            RemoveHandler f.lbStatus.SelectedIndexChanged, handler
-        End Try
+        CancelOnceShown("New file:", f.mnuImportFolder, dir & "IN")
         Assert.Contains("Added 1 files", Status())
 
         WhenAsked("Browse For Folder", "OK", dir & "IN")
@@ -128,16 +119,7 @@ Public Class FileJobsTests
         Directory.CreateDirectory(dir & "BACKUP")
         File.WriteAllText(dir & "BACKUP/MOVIE.M4V", "old")
         overwrite = 2
-        Dim handler As EventHandler = Sub()
-                                          If Status().Contains("copy skipped") Then f.mnuCancel.PerformClick()
-                                      End Sub
-        AddHandler f.lbStatus.SelectedIndexChanged, handler
-        Try
-            WhenAsked("Browse For Folder", "OK", dir & "BACKUP")
-            f.mnuBackup.PerformClick()
-        Finally
-            RemoveHandler f.lbStatus.SelectedIndexChanged, handler
-        End Try
+        CancelOnceShown("copy skipped", f.mnuBackup, dir & "BACKUP")
 
         Assert.Equal({"Test Movie", "Test Show Season 1"}, Listed())
         Assert.Equal({dir & "BACKUP/MOVIE.M4V"}, Directory.GetFiles(dir & "BACKUP"))

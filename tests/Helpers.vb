@@ -188,6 +188,24 @@ Module Helpers
                            End Sub, Function(f) f.Text = title)
     End Sub
 
+    ''' <summary>
+    ''' Runs a job that asks for a folder from its menu and clicks Cancel as soon as the status
+    ''' list shows the text.
+    ''' </summary>
+    Friend Sub CancelOnceShown(ByVal text As String, ByVal menu As ToolStripMenuItem, ByVal folder As String)
+        Dim f As mainForm = MainWindow()
+        Dim handler As EventHandler = Sub()
+                                          If Status().Contains(text) Then f.mnuCancel.PerformClick()
+                                      End Sub
+        AddHandler f.lbStatus.SelectedIndexChanged, handler
+        Try
+            WhenAsked("Browse For Folder", "OK", folder)
+            menu.PerformClick()
+        Finally
+            RemoveHandler f.lbStatus.SelectedIndexChanged, handler
+        End Try
+    End Sub
+
     Friend Function Key(ByVal k As Keys) As KeyEventArgs
         Return New KeyEventArgs(k)
     End Function

@@ -35,9 +35,7 @@ Public Class StartAndDatabaseTests
     <Fact>
     Public Sub Exit_WhileTheListIsFilling_StopsTheLoadFirst_AndSavesTheWholeIndex()
         Dim dir As String = Fresh()
-        Dim f As mainForm = MainWindow()
-        NewDatabase(dir & "BIG.MXA")
-        AddMovie(Copy("MOVIE.M4V", dir))
+        Dim f As mainForm = Imported(dir, "MOVIE.M4V")
         SaveDatabase()
         CloseDatabase()
         Dim movie As String = File.ReadAllLines(IDXName)(0)
