@@ -298,7 +298,7 @@ Public Class TVSeries
         End If
     End Sub
 
-    Private Sub cmuWatchSoon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuWatchSoon.Click
+    Private Sub cmnuWatchSoon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuWatchSoon.Click
         If Me.cmnuWatchSoon.Text = "Clear Watch Soon" Then
             SetCompositeFlag(lvEpisodes, 2, 0)
         Else

@@ -34,7 +34,7 @@ Partial Public Class mainForm
         End If
     End Sub
 
-    Private Sub cmuWatchSoon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuWatchSoon.Click
+    Private Sub cmnuWatchSoon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuWatchSoon.Click
         If cmnuWatchSoon.Text = "Clear Watch Soon" Then
             SetCompositeFlag(lvMovies, 2, 0)
         Else
