@@ -2387,7 +2387,7 @@ Module [Global]
 #Region "GetKey"
     Friend Function CreateIDXKey(ByVal apd As APData, Optional ByVal dirty As Boolean = False) As String
 
-        Dim fiscalString As String
+        Dim keyName As String
         Dim sb As StringBuilder
         Dim apdLength As Integer = GetSizeOfAPD(apd)
 
@@ -2407,43 +2407,43 @@ Module [Global]
 
             sb.Insert(0, "2")
             If (apd.TVShow = "") Then
-                fiscalString = "Unknown"
+                keyName = "Unknown"
             Else
-                fiscalString = apd.TVShow.Trim
+                keyName = apd.TVShow.Trim
             End If
 
-            sb.Append(fiscalString & ff & apd.TVSeason)
+            sb.Append(keyName & ff & apd.TVSeason)
 
         ElseIf apd.Kind = "Movie" Then
 
             sb.Insert(0, "0")
             If (apd.Title = "") Then
-                fiscalString = "Unknown"
+                keyName = "Unknown"
             Else
-                fiscalString = apd.Title.Trim
+                keyName = apd.Title.Trim
             End If
 
-            sb.Append(fiscalString)
+            sb.Append(keyName)
         ElseIf apd.Kind = tvShow Then
             sb.Insert(0, "1")
             If (apd.TVShow = "") Then
-                fiscalString = "Unknown"
+                keyName = "Unknown"
             Else
-                fiscalString = apd.TVShow.Trim
+                keyName = apd.TVShow.Trim
             End If
 
-            sb.Append(fiscalString & ff & apd.TVSeason & ff & apd.TVEpisode)
+            sb.Append(keyName & ff & apd.TVSeason & ff & apd.TVEpisode)
 
         ElseIf apd.Kind = "Music Video" Then
 
             sb.Insert(0, "0")
             If (apd.Title = "") Then
-                fiscalString = "Unknown"
+                keyName = "Unknown"
             Else
-                fiscalString = apd.Title.Trim
+                keyName = apd.Title.Trim
             End If
 
-            sb.Append(fiscalString)
+            sb.Append(keyName)
 
         Else
             LogError("Invalid value for apd kind")

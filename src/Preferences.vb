@@ -14,12 +14,12 @@ Public Class Preferences
     ''' collection assigned at load is left unchanged.
     ''' </summary>
     Friend seExportFields As New Collection
-    Friend localSE As Boolean
+    Friend seExportEpisodes As Boolean
 
     Private Sub Preferences_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         seExportFields = exportFields
-        localSE = exportEpisodes
+        seExportEpisodes = exportEpisodes
         cbAllEpisodes.Checked = allSeasonEpisodes
         cbUpdateiTunes.Checked = updateiTunes
         If checkForUpdates Then
@@ -173,7 +173,7 @@ errHndlr:
         For Each exp In seExportFields
             SE.lbExportFields.SetSelected(exp, True)
         Next
-        SE.cbExportEpisodes.Checked = localSE
+        SE.cbExportEpisodes.Checked = seExportEpisodes
 
         If SE.ShowDialog() = Windows.Forms.DialogResult.OK Then
             seExportFields = New Collection
@@ -182,9 +182,9 @@ errHndlr:
                 seExportFields.Add(exp, CStr(exp))
             Next
             If SE.cbExportEpisodes.Checked Then
-                localSE = True
+                seExportEpisodes = True
             Else
-                localSE = False
+                seExportEpisodes = False
             End If
         End If
     End Sub

@@ -104,12 +104,12 @@ Public Class TVSeries
 
             If idx.apd.Filename IsNot Nothing Then
                 If System.IO.File.Exists(idx.apd.Filename) Then
-                    Dim thdMp As Process = New Process()
+                    Dim player As Process = New Process()
 
-                    thdMp.StartInfo.FileName = moviePlayer
+                    player.StartInfo.FileName = moviePlayer
                     ' The quotes keep a path with spaces as one argument to the player.
-                    thdMp.StartInfo.Arguments = Chr(34) & idx.apd.Filename & Chr(34)
-                    thdMp.Start()
+                    player.StartInfo.Arguments = Chr(34) & idx.apd.Filename & Chr(34)
+                    player.Start()
                 Else
                     LogError("File " & idx.apd.Filename & " does not exist.")
                 End If

@@ -431,9 +431,9 @@ Partial Public Class mainForm
                 ' and "2" means a series entry whose episodes go with it.
                 Dim keyBits() As String = idx.key.Split(ChrW(12))
                 If keyBits(0) = "1" Then
-                    Dim indexAD As Integer = GetVirtTVShowIndex(keyBits(6), keyBits(7))
-                    If indexAD <> -1 Then
-                        Dim idx2 As IDXData = index(indexAD)
+                    Dim seasonIndex As Integer = GetVirtTVShowIndex(keyBits(6), keyBits(7))
+                    If seasonIndex <> -1 Then
+                        Dim idx2 As IDXData = index(seasonIndex)
                         ' A virtual show with one episode may have no loaded APData, so it is read
                         ' from the database at apdOffset before its count is lowered.
                         If idx2.apd Is Nothing Then
@@ -644,30 +644,30 @@ Partial Public Class mainForm
 
     Private Function ProcessArgs() As Boolean
 
-        Dim aras() As String = Environment.GetCommandLineArgs()
+        Dim args() As String = Environment.GetCommandLineArgs()
         Dim i As Integer
 
         ' Element 0 is the program path, so the loop starts at 1. /D and /K take the next argument
         ' as their value, and other letters are ignored.
-        For i = 1 To aras.Length - 1
-            If aras(i).Length < 1 OrElse aras(i).ToCharArray()(0) <> "/" Then
-                LogError("Parameter " & aras(i) & " not valid")
+        For i = 1 To args.Length - 1
+            If args(i).Length < 1 OrElse args(i).ToCharArray()(0) <> "/" Then
+                LogError("Parameter " & args(i) & " not valid")
                 ' The first bad argument stops parsing and returns False.
                 Return False
             End If
-            Select Case Char.ToUpper(aras(i).ToCharArray()(1))
+            Select Case Char.ToUpper(args(i).ToCharArray()(1))
                 Case "D"
-                    If i < aras.Length - 1 Then
+                    If i < args.Length - 1 Then
                         i = i + 1
-                        DBName = aras(i)
+                        DBName = args(i)
                     Else
                         LogError("/D must be followed by the fully qualified path of the database.")
                         Return False
                     End If
                 Case "K"
-                    If i < aras.Length - 1 Then
+                    If i < args.Length - 1 Then
                         i = i + 1
-                        parmFilterKind = aras(i)
+                        parmFilterKind = args(i)
                     Else
                         LogError("/K must be followed by a valid kind (Movie, TV Show, ....")
                         Return False

@@ -168,8 +168,8 @@ Partial Public Class mainForm
 				If rtnString.Length > 1 Then rtnString.Remove(rtnString.Length - 1, 1)	 'remove trailing comma
 				SaveSetting("Preferences", "ExportFields", rtnString.ToString)
 			End If
-			SaveSetting("Preferences", "ExportEpisodes", CStr(prefWindow.localSE))
-			exportEpisodes = prefWindow.localSE
+			SaveSetting("Preferences", "ExportEpisodes", CStr(prefWindow.seExportEpisodes))
+			exportEpisodes = prefWindow.seExportEpisodes
 
 			If prefWindow.tbDirRedirectFrom.Text <> "" Then
 				dirRedirectFrom = prefWindow.tbDirRedirectFrom.Text.ToUpper

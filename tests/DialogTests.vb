@@ -165,7 +165,7 @@ Public Class DialogTests
                                           p.seExportFields = New Collection
                                           p.seExportFields.Add(2, "2")
                                           p.seExportFields.Add(8, "8")
-                                          p.localSE = True
+                                          p.seExportEpisodes = True
                                           p.OK_Button.PerformClick()
                                       End Sub)
             f.mnuPreferences.PerformClick()
