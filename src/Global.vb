@@ -1379,7 +1379,7 @@ Module [Global]
             End If
             If version = 8 Then
                 bwDB.BaseStream.Seek(0, SeekOrigin.Begin)
-                version = 9
+                version = DBVersion
                 bwDB.Write(version)
             End If
 
@@ -1553,7 +1553,7 @@ Module [Global]
 
             If version = 8 Then
                 bwDB.BaseStream.Seek(0, SeekOrigin.Begin)
-                version = 9
+                version = DBVersion
                 bwDB.Write(version)
 
             End If

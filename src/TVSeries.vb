@@ -131,10 +131,10 @@ Public Class TVSeries
                 idx.key = UpdateIDXKey(idx)
                 index(idx.idxSub) = idx
 
-                ' The key is a list of fields separated by Chr(12). Field 0 is "1" for an episode
+                ' The key is a list of fields separated by ff. Field 0 is "1" for an episode
                 ' and "2" for a season. Fields 6 and 7 find the series record whose episode count
                 ' is kept.
-                bkey = idx.key.Split(Chr(12))
+                bkey = idx.key.Split(ff)
                 ' Deleting an episode lowers the series record's TVEpisode by one. If
                 ' GetVirtTVShowIndex returns -1, the count is left as it is.
                 If bkey(0) = "1" Then

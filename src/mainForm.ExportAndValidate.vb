@@ -61,7 +61,7 @@ Partial Public Class mainForm
                         Continue For
                     End If
 
-                    If idx.apd.Kind = "TV Show" Then
+                    If idx.apd.Kind = tvShow Then
                         ' Option Compare Text makes these Kind and key checks case-insensitive.
                         ' The Collection is keyed by title, so a show appears only once however
                         ' many rows it has in the list.
@@ -73,7 +73,7 @@ Partial Public Class mainForm
                     End If
                 Else
                     If Not exportEpisodes Then
-                        If idx.apd.Kind = "TV Show" Then
+                        If idx.apd.Kind = tvShow Then
                             If tvShows.Contains(idx.apd.TVShow) Then
                                 Continue For
                             End If
@@ -142,17 +142,17 @@ Partial Public Class mainForm
 
         If F.ShowDialog = Windows.Forms.DialogResult.OK Then
             exportPath = System.IO.Path.GetDirectoryName(F.FileName)
-            SaveSetting("Preferences", "ExportPath", exportPath)
+            SaveSetting(sectionName, "ExportPath", exportPath)
             ' Filter index 1, 2 and 3 map to TAB, XML and ALL. The choice is saved so the next
             ' export opens with the same filter selected.
             If F.FilterIndex = 1 Then
-                SaveSetting("Preferences", "ExportType", "TAB")
+                SaveSetting(sectionName, "ExportType", "TAB")
                 exportType = "TAB"
             ElseIf F.FilterIndex = 2 Then
-                SaveSetting("Preferences", "ExportType", "XML")
+                SaveSetting(sectionName, "ExportType", "XML")
                 exportType = "XML"
             Else
-                SaveSetting("Preferences", "ExportType", "ALL")
+                SaveSetting(sectionName, "ExportType", "ALL")
                 exportType = "ALL"
             End If
 
@@ -215,7 +215,7 @@ Partial Public Class mainForm
         End If
         If defaultPath <> Fb.SelectedPath Then
             defaultPath = Fb.SelectedPath
-            SaveSetting("Preferences", regName, defaultPath)
+            SaveSetting(sectionName, regName, defaultPath)
         End If
 
         prefix = Fb.SelectedPath & "\"

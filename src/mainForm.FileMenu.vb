@@ -37,10 +37,10 @@ Partial Public Class mainForm
       ' Only the normal state is stored, so a maximized or minimized size never replaces the
       ' restore size.
       If (Me.WindowState = FormWindowState.Normal) Then                                           'Save form position and size
-        SaveSetting("Preferences", "Height", Me.Height.ToString)
-        SaveSetting("Preferences", "Width", Me.Width.ToString)
-        SaveSetting("Preferences", "Top", Me.Top.ToString)
-        SaveSetting("Preferences", "Left", Me.Left.ToString)
+        SaveSetting(sectionName, "Height", Me.Height.ToString)
+        SaveSetting(sectionName, "Width", Me.Width.ToString)
+        SaveSetting(sectionName, "Top", Me.Top.ToString)
+        SaveSetting(sectionName, "Left", Me.Left.ToString)
       End If
     End Sub
 
@@ -102,9 +102,9 @@ Partial Public Class mainForm
           fsDB = New IO.FileStream(ofDialog.FileName, IO.FileMode.CreateNew, IO.FileAccess.ReadWrite)
           brDB = New IO.BinaryReader(fsDB)
           bwDB = New IO.BinaryWriter(fsDB)
-          ' The literal is an Integer, so the header is Int32 version, Int32 count and one byte.
+          ' DBVersion is an Integer, so the header is Int32 version, Int32 count and one byte.
           ' diskMark is still 0, so a new file is 9 bytes.
-          bwDB.Write(9)                                                   'File format version
+          bwDB.Write(DBVersion)                                           'File format version
           z = 0
           bwDB.Write(z)                                                   'Number of movies in the database
           bwDB.Write(diskMark)                                            'Mark the file closed
@@ -129,10 +129,10 @@ Partial Public Class mainForm
         Else
           DisplayDBName = DBName
         End If
-        SaveSetting("Preferences", "DBName", DBName)
+        SaveSetting(sectionName, "DBName", DBName)
         ' DBPath always ends in a backslash, so file names can be appended directly.
         DBPath = Path.GetDirectoryName(DBName) & "\"
-        SaveSetting("Preferences", "DBPath", DBPath)
+        SaveSetting(sectionName, "DBPath", DBPath)
         EnableMenus()
         Me.Text = "MovieLibrary - " & DisplayDBName
       End If
@@ -184,9 +184,9 @@ Partial Public Class mainForm
         tFill = New Thread(AddressOf ReadDatabase)
         tFill.SetApartmentState(ApartmentState.STA)
         tFill.Start()
-        SaveSetting("Preferences", "DBName", DBName)
+        SaveSetting(sectionName, "DBName", DBName)
         DBPath = Path.GetDirectoryName(DBName) & "\"
-        SaveSetting("Preferences", "DBPath", DBPath)
+        SaveSetting(sectionName, "DBPath", DBPath)
         EnableMenus()
       End If
     End Sub
@@ -216,7 +216,7 @@ Partial Public Class mainForm
         Exit Sub
       End Try
       Try
-        bwTemp.Write(9)                                                     'File format version
+        bwTemp.Write(DBVersion)                                             'File format version
         bwTemp.Write(index.Count)                                           'Temporary number of movies in the database
         ' Walking downward adds entries to idxTemp in reverse order, and that is the order the new
         ' index file gets.
@@ -340,7 +340,7 @@ Partial Public Class mainForm
         If (ofDialog.FileNames.Length > 0) Then
           ' The next import dialog opens in the folder of the first chosen file.
           lastDir = IO.Path.GetDirectoryName(ofDialog.FileNames(0))
-          SaveSetting("Preferences", "LastDir", lastDir)
+          SaveSetting(sectionName, "LastDir", lastDir)
         End If
         mnuCancel.Visible = False
         Me.Text = "MovieLibrary - " & DisplayDBName
@@ -662,7 +662,7 @@ Partial Public Class mainForm
 
       AddField(sb, 0, idx.apd.Filename)
       AddField(sb, 1, idx.apd.Kind)
-      If (idx.apd.Kind = "TV Show") AndAlso Not (idx.apd.VirtualTVShow) Then         'Deal with lack of volume display in iTunes
+      If (idx.apd.Kind = tvShow) AndAlso Not (idx.apd.VirtualTVShow) Then         'Deal with lack of volume display in iTunes
         AddField(sb, 2, idx.apd.TVShow)
       Else
         AddField(sb, 2, idx.apd.Title)

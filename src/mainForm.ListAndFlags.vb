@@ -197,7 +197,7 @@ Partial Public Class mainForm
         ' topath must end with a backslash, because folder and file names are appended to it
         ' directly. A "TV Show" record with a blank TVShow goes under Movies.
         If autoITunes Then
-            If idx.apd.Kind = "TV Show" AndAlso idx.apd.TVShow <> "" Then
+            If idx.apd.Kind = tvShow AndAlso idx.apd.TVShow <> "" Then
                 topath = topath & "TV Shows\" & idx.apd.TVShow & "\"
             Else
                 topath = topath & "Movies\"
@@ -426,10 +426,10 @@ Partial Public Class mainForm
 
                 idx.key = UpdateIDXKey(idx)
                 index(idx.idxSub) = idx
-                ' The key holds fields separated by ChrW(12). Field 0 decides the follow-up: "1"
+                ' The key holds fields separated by ff. Field 0 decides the follow-up: "1"
                 ' means the entry is counted under the virtual TV show found from fields 6 and 7,
                 ' and "2" means a series entry whose episodes go with it.
-                Dim keyBits() As String = idx.key.Split(ChrW(12))
+                Dim keyBits() As String = idx.key.Split(ff)
                 If keyBits(0) = "1" Then
                     Dim seasonIndex As Integer = GetVirtTVShowIndex(keyBits(6), keyBits(7))
                     If seasonIndex <> -1 Then

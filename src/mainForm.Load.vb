@@ -127,13 +127,13 @@ Partial Public Class mainForm
         Dim loadLeft As Integer = -1
         Dim loadStr As String
 
-        loadStr = GetSetting("Preferences", "Height")
+        loadStr = GetSetting(sectionName, "Height")
         If Not (loadStr Is Nothing) And IsNumeric(loadStr) Then loadHeight = CInt(loadStr)
-        loadStr = GetSetting("Preferences", "Width")
+        loadStr = GetSetting(sectionName, "Width")
         If Not (loadStr Is Nothing) And IsNumeric(loadStr) Then loadWidth = CInt(loadStr)
-        loadStr = GetSetting("Preferences", "Left")
+        loadStr = GetSetting(sectionName, "Left")
         If Not (loadStr Is Nothing) And IsNumeric(loadStr) Then loadLeft = CInt(loadStr)
-        loadStr = GetSetting("Preferences", "Top")
+        loadStr = GetSetting(sectionName, "Top")
         If Not (loadStr Is Nothing) And IsNumeric(loadStr) Then loadTop = CInt(loadStr)
         ' Saved bounds are used only if both sides exceed 50 and some part of the window stays
         ' right of and below the screen origin. For example, Left -300 with Width 400 gives a
@@ -145,13 +145,13 @@ Partial Public Class mainForm
             Me.Left = loadLeft
             Me.Top = loadTop
         End If
-        loadStr = GetSetting("Preferences", "AnswerYes")
+        loadStr = GetSetting(sectionName, "AnswerYes")
         ' TryParse leaves answerYesOnErrors False when the setting is missing or not a valid
         ' Boolean.
         Boolean.TryParse(loadStr, answerYesOnErrors)
 
-        exportPath = GetSetting("Preferences", "ExportPath")
-        exportType = GetSetting("Preferences", "ExportType")
+        exportPath = GetSetting(sectionName, "ExportPath")
+        exportType = GetSetting(sectionName, "ExportType")
         OpenStartupFile()
 
         [Global].machineName = System.Environment.MachineName
@@ -162,8 +162,8 @@ Partial Public Class mainForm
             LogStatus("Could not read the shares of " & [Global].machineName & ".  Error = " & ex.Message)
         End Try
         [Global].machineName = "\\" & [Global].machineName
-        backupPath = GetSetting("Preferences", "backupPath")
-        archivePath = GetSetting("Preferences", "archivePath")
+        backupPath = GetSetting(sectionName, "backupPath")
+        archivePath = GetSetting(sectionName, "archivePath")
         If Not DBName Is Nothing AndAlso DBName <> "" Then
             DisplayDBName = Path.GetFileNameWithoutExtension(DBName)
             ' The apartment state must be set before Start, because it cannot be changed once the

@@ -29,7 +29,7 @@ Partial Public Class mainForm
 		' applied and persisted.
 		If prefWindow.ShowDialog() <> Windows.Forms.DialogResult.Cancel Then
 			stripParens = prefWindow.cbStripParens.Checked()
-			SaveSetting("Preferences", "StripParens", CStr(stripParens))
+			SaveSetting(sectionName, "StripParens", CStr(stripParens))
 			If prefWindow.cbSort.Checked Then
 				If Not sortList Then
 					sortList = True
@@ -39,27 +39,27 @@ Partial Public Class mainForm
 			Else
 				sortList = False
 			End If
-			SaveSetting("Preferences", "SortList", CStr(sortList))
+			SaveSetting(sectionName, "SortList", CStr(sortList))
 			allSeasonEpisodes = prefWindow.cbAllEpisodes.Checked()
-			SaveSetting("Preferences", "AllEpisodes", CStr(allSeasonEpisodes))
+			SaveSetting(sectionName, "AllEpisodes", CStr(allSeasonEpisodes))
 			If prefWindow.cbCheckForUpdates.Checked Then
 				checkForUpdates = True
 				' An empty day count falls back to 7. The count is only saved while update
 				' checking is on, so turning it off keeps the last stored value.
 				If prefWindow.tbCheckDays.Text = "" Then checkForUpdateDays = 7 Else checkForUpdateDays = CInt(prefWindow.tbCheckDays.Text)
-				SaveSetting("Preferences", "CheckForUpdateDays", CStr(checkForUpdateDays))
+				SaveSetting(sectionName, "CheckForUpdateDays", CStr(checkForUpdateDays))
 			Else
 				checkForUpdates = False
 			End If
-			SaveSetting("Preferences", "CheckForUpdates", CStr(checkForUpdates))
+			SaveSetting(sectionName, "CheckForUpdates", CStr(checkForUpdates))
 			displayYear = prefWindow.cbDisplayYear.Checked()
-			SaveSetting("Preferences", "DisplayYear", CStr(displayYear))
+			SaveSetting(sectionName, "DisplayYear", CStr(displayYear))
 			answerYesOnErrors = prefWindow.cbAnswerYes.Checked()
-			SaveSetting("Preferences", "AnswerYes", CStr(answerYesOnErrors))
+			SaveSetting(sectionName, "AnswerYes", CStr(answerYesOnErrors))
 			updateiTunes = prefWindow.cbUpdateiTunes.Checked()
-			SaveSetting("Preferences", "UpdateiTunes", CStr(updateiTunes))
+			SaveSetting(sectionName, "UpdateiTunes", CStr(updateiTunes))
 			autoITunes = prefWindow.cbautoITunes.Checked()
-			SaveSetting("Preferences", "AutoITunes", CStr(autoITunes))
+			SaveSetting(sectionName, "AutoITunes", CStr(autoITunes))
 			MLDroid = prefWindow.cbMLDroid.Checked()
 			If MLDroid Then
 				' A file name is asked for only when none is set yet. If the user gives none, the
@@ -70,11 +70,11 @@ Partial Public Class mainForm
 						LogError("MLDroid option disabled.")
 						MLDroid = False
 					Else
-						SaveSetting("Preferences", "MLDroidFilename", MLDroidFileName)
+						SaveSetting(sectionName, "MLDroidFilename", MLDroidFileName)
 					End If
 				End If
 			End If
-			SaveSetting("Preferences", "MLDroid", CStr(MLDroid))
+			SaveSetting(sectionName, "MLDroid", CStr(MLDroid))
 
 			' Custom flags 1 to 4 live in slots 4 to 7 of flagLabels and flagKeys. Slots 0 to 3
 			' are the fixed Watched, Don't Watch, Watch Soon and New flags. Only the first
@@ -84,54 +84,54 @@ Partial Public Class mainForm
 				flagLabels(4) = prefWindow.tbFlag1.Text
 				If prefWindow.tbKey1.Text <> "" Then flagKeys(4) = AscW(prefWindow.tbKey1.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt1.Visible = True
-				SaveSetting("Preferences", "Label1", prefWindow.tbFlag1.Text)
-				If prefWindow.tbKey1.Text <> "" Then SaveSetting("Preferences", "Key1", prefWindow.tbKey1.Text)
+				SaveSetting(sectionName, "Label1", prefWindow.tbFlag1.Text)
+				If prefWindow.tbKey1.Text <> "" Then SaveSetting(sectionName, "Key1", prefWindow.tbKey1.Text)
 			Else
 				' An empty label removes the flag completely: the menu item is hidden, both slots
 				' are cleared and the stored settings are deleted.
 				cmnuOpt1.Visible = False
 				flagLabels(4) = Nothing
 				flagKeys(4) = Nothing
-				DeleteSetting("Preferences", "Label1")
-				DeleteSetting("Preferences", "Key1")
+				DeleteSetting(sectionName, "Label1")
+				DeleteSetting(sectionName, "Key1")
 			End If
 			If prefWindow.tbFlag2.Text <> "" Then
 				flagLabels(5) = prefWindow.tbFlag2.Text
 				If prefWindow.tbKey2.Text <> "" Then flagKeys(5) = AscW(prefWindow.tbKey2.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt2.Visible = True
-				SaveSetting("Preferences", "Label2", prefWindow.tbFlag2.Text)
-				If prefWindow.tbKey2.Text <> "" Then SaveSetting("Preferences", "Key2", prefWindow.tbKey2.Text)
+				SaveSetting(sectionName, "Label2", prefWindow.tbFlag2.Text)
+				If prefWindow.tbKey2.Text <> "" Then SaveSetting(sectionName, "Key2", prefWindow.tbKey2.Text)
 			Else
 				cmnuOpt2.Visible = False
 				flagLabels(5) = Nothing
 				flagKeys(5) = Nothing
-				DeleteSetting("Preferences", "Label2")
-				DeleteSetting("Preferences", "Key2")
+				DeleteSetting(sectionName, "Label2")
+				DeleteSetting(sectionName, "Key2")
 			End If
 			If prefWindow.tbFlag3.Text <> "" Then
 				flagLabels(6) = prefWindow.tbFlag3.Text
 				If prefWindow.tbKey3.Text <> "" Then flagKeys(6) = AscW(prefWindow.tbKey3.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt3.Visible = True
-				SaveSetting("Preferences", "Label3", prefWindow.tbFlag3.Text)
-				If prefWindow.tbKey3.Text <> "" Then SaveSetting("Preferences", "Key3", prefWindow.tbKey3.Text)
+				SaveSetting(sectionName, "Label3", prefWindow.tbFlag3.Text)
+				If prefWindow.tbKey3.Text <> "" Then SaveSetting(sectionName, "Key3", prefWindow.tbKey3.Text)
 			Else
 				flagLabels(6) = Nothing
 				flagKeys(6) = Nothing
-				DeleteSetting("Preferences", "Label3")
-				DeleteSetting("Preferences", "Key3")
+				DeleteSetting(sectionName, "Label3")
+				DeleteSetting(sectionName, "Key3")
 				cmnuOpt3.Visible = False
 			End If
 			If prefWindow.tbFlag4.Text <> "" Then
 				flagLabels(7) = prefWindow.tbFlag4.Text
 				If prefWindow.tbKey4.Text <> "" Then flagKeys(7) = AscW(prefWindow.tbKey4.Text.ToUpper.ToCharArray()(0))
 				cmnuOpt4.Visible = True
-				SaveSetting("Preferences", "Label4", prefWindow.tbFlag4.Text)
-				If prefWindow.tbKey4.Text <> "" Then SaveSetting("Preferences", "Key4", prefWindow.tbKey4.Text)
+				SaveSetting(sectionName, "Label4", prefWindow.tbFlag4.Text)
+				If prefWindow.tbKey4.Text <> "" Then SaveSetting(sectionName, "Key4", prefWindow.tbKey4.Text)
 			Else
 				flagLabels(7) = Nothing
 				flagKeys(7) = Nothing
-				DeleteSetting("Preferences", "Label4")
-				DeleteSetting("Preferences", "Key4")
+				DeleteSetting(sectionName, "Label4")
+				DeleteSetting(sectionName, "Key4")
 				cmnuOpt4.Visible = False
 			End If
 
@@ -153,7 +153,7 @@ Partial Public Class mainForm
 				decoding = False
 			End If
 
-			SaveSetting("Preferences", "defaultFlag", CStr(defaultFlag))
+			SaveSetting(sectionName, "defaultFlag", CStr(defaultFlag))
 			' Nothing here means the export preferences were never opened in this dialog, so the
 			' current export fields are kept.
 			If prefWindow.seExportFields IsNot Nothing Then	  'cancel out if exportFields were not defined by export prefs
@@ -166,37 +166,37 @@ Partial Public Class mainForm
 				' For example, fields 3, 5 and 9 build "3,5,9," and are saved as "3,5,9". A single
 				' field "3," becomes "3". An empty list saves "".
 				If rtnString.Length > 1 Then rtnString.Remove(rtnString.Length - 1, 1)	 'remove trailing comma
-				SaveSetting("Preferences", "ExportFields", rtnString.ToString)
+				SaveSetting(sectionName, "ExportFields", rtnString.ToString)
 			End If
-			SaveSetting("Preferences", "ExportEpisodes", CStr(prefWindow.seExportEpisodes))
+			SaveSetting(sectionName, "ExportEpisodes", CStr(prefWindow.seExportEpisodes))
 			exportEpisodes = prefWindow.seExportEpisodes
 
 			If prefWindow.tbDirRedirectFrom.Text <> "" Then
 				dirRedirectFrom = prefWindow.tbDirRedirectFrom.Text.ToUpper
-				SaveSetting("Preferences", "DirRedirectFrom", dirRedirectFrom)
+				SaveSetting(sectionName, "DirRedirectFrom", dirRedirectFrom)
 			Else
-				DeleteSetting("Preferences", "DirRedirectFrom")
+				DeleteSetting(sectionName, "DirRedirectFrom")
 				dirRedirectFrom = Nothing
 			End If
 			If prefWindow.tbMoviePlayer.Text <> "" Then
 				moviePlayer = prefWindow.tbMoviePlayer.Text
-				SaveSetting("Preferences", "MoviePlayer", moviePlayer)
+				SaveSetting(sectionName, "MoviePlayer", moviePlayer)
 			Else
-				DeleteSetting("Preferences", "MoviePlayer")
+				DeleteSetting(sectionName, "MoviePlayer")
 				moviePlayer = Nothing
 			End If
 			If prefWindow.tbDirRedirectTo.Text <> "" Then
 				dirRedirectTo = prefWindow.tbDirRedirectTo.Text.ToUpper
-				SaveSetting("Preferences", "DirRedirectTo", dirRedirectTo)
+				SaveSetting(sectionName, "DirRedirectTo", dirRedirectTo)
 			Else
-				DeleteSetting("Preferences", "DirRedirectTo")
+				DeleteSetting(sectionName, "DirRedirectTo")
 				dirRedirectTo = Nothing
 			End If
 
 			overwrite = prefWindow.cbOverwrite.SelectedIndex
 			' SelectedIndex is -1 when nothing is chosen, which is stored as 0.
 			If overwrite = -1 Then overwrite = 0
-			SaveSetting("Preferences", "overwrite", CStr(overwrite))
+			SaveSetting(sectionName, "overwrite", CStr(overwrite))
 		End If
 	End Sub
 
@@ -330,7 +330,7 @@ Partial Public Class mainForm
 
 	Private Sub mnuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAbout.Click
 		Dim myAboutBox As New AboutBox
-		myAboutBox.LabelVersion.Text = "Version " & CStr(2) & "." & CStr(9)
+		myAboutBox.LabelVersion.Text = "Version " & MajVersion & "." & MinVersion
 		myAboutBox.ShowDialog()
 	End Sub
 
@@ -400,7 +400,7 @@ Partial Public Class mainForm
 
 		' When all season episodes are off, non-virtual TV show entries are skipped. Returning
 		' True with yPos unchanged means no page break is requested.
-		If allSeasonEpisodes = False AndAlso apd.Kind = "TV Show" AndAlso apd.VirtualTVShow = False Then Return True	'don't print all season episodes
+		If allSeasonEpisodes = False AndAlso apd.Kind = tvShow AndAlso apd.VirtualTVShow = False Then Return True	'don't print all season episodes
 		Dim lineString As String = FixSpecialCharacters(apd.Title)
 		If apd.duration.TotalSeconds <> 0 Then	'display duration
 			Dim timeString As String = apd.duration.ToString
@@ -430,7 +430,7 @@ Partial Public Class mainForm
 		Dim stringFormat As New System.Drawing.StringFormat
 		Dim temp2 As String
 
-		If allSeasonEpisodes = False AndAlso apd.Kind = "TV Show" AndAlso apd.VirtualTVShow = False Then Return True 'don't print all season episodes
+		If allSeasonEpisodes = False AndAlso apd.Kind = tvShow AndAlso apd.VirtualTVShow = False Then Return True 'don't print all season episodes
 		Dim lineString As String = FixSpecialCharacters(apd.Title) 'This is the first line of the display
 		If apd.duration.TotalSeconds <> 0 Then	'display duration
 			Dim timeString As String = apd.duration.ToString
@@ -498,7 +498,7 @@ Partial Public Class mainForm
 		Dim stringFormat As New System.Drawing.StringFormat
 		Dim temp2 As String
 
-		If allSeasonEpisodes = False AndAlso apd.Kind = "TV Show" AndAlso apd.VirtualTVShow = False Then Return True 'don't print all season episodes
+		If allSeasonEpisodes = False AndAlso apd.Kind = tvShow AndAlso apd.VirtualTVShow = False Then Return True 'don't print all season episodes
 		Dim textBoxWidth As Single
 		Dim imageHeight As Single
 		Dim imageWidth As Single
