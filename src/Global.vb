@@ -2182,7 +2182,7 @@ Module [Global]
         Dim vbMP4T As New MP4V2Wrapper.VBMP4Tags
 
         Try
-            Dim vbMP4THandle = MP4V2Wrapper.VBMP4TagsAlloc()
+            MP4V2Wrapper.VBMP4TagsAlloc()
             MP4V2Wrapper.VBMP4TagsFetch(vbMP4T, mp4FileHandle)
             MP4V2Wrapper.VBMP4TagsFree(vbMP4T)
 
@@ -2293,14 +2293,12 @@ Module [Global]
 
         Dim s As New IO.MemoryStream
         i1.Save(s, i1.RawFormat)
-        ReDim Preserve b1(s.Length - 1)
         b1 = s.ToArray
 
         s.Close()
 
         s = New IO.MemoryStream
         i2.Save(s, i2.RawFormat)
-        ReDim Preserve b2(s.Length - 1)
         b2 = s.ToArray
 
         If b1.Length <> b2.Length Then Return False
@@ -2888,7 +2886,7 @@ Module [Global]
                 Return Nothing
             End If
 
-            Dim vbMP4THandle = MP4V2Wrapper.VBMP4TagsAlloc()
+            MP4V2Wrapper.VBMP4TagsAlloc()
             MP4V2Wrapper.VBMP4TagsFetch(vbMP4T, mp4FileHandle)
 
         Catch ex As Exception
@@ -2965,18 +2963,11 @@ Module [Global]
 
             Dim memStream As New IO.MemoryStream(arrImageBytes)
 
-            Dim bm As Bitmap
-
             Try
-                bm = New Bitmap(memStream)
-                apd.Cover = bm
+                apd.Cover = New Bitmap(memStream)
             Catch ex As Exception
                 LogError("Couldn't read cover art for " & s)
             End Try
-
-            bm = Nothing
-            memStream = Nothing
-            ReDim Preserve arrImageBytes(-1)
 
         End If
 
@@ -3306,9 +3297,7 @@ Module [Global]
 
         If useAll Then
 
-            For Each selLVI As ListViewItem In lv.Items
-                Dim lvi = selLVI
-
+            For Each lvi As ListViewItem In lv.Items
                 Dim lvidx As IDXData = LVItoIDX(lvi.Tag)
 
                 If lvidx.flags And (1 << i) Then
@@ -3330,9 +3319,7 @@ Module [Global]
         Else
 
 
-            For Each selLVI As ListViewItem In lv.SelectedItems
-                Dim lvi = selLVI
-
+            For Each lvi As ListViewItem In lv.SelectedItems
                 Dim lvidx As IDXData = LVItoIDX(lvi.Tag)
 
                 If lvidx.flags And (1 << i) Then
@@ -3366,12 +3353,8 @@ Module [Global]
         Dim entry As Integer
 
         IDXDirty = True
-        For Each selLVI As ListViewItem In lv.SelectedItems
-            Dim lvi = selLVI
-
-            Dim lvidx As IDXData = LVItoIDX(lvi.Tag)
-
-            selIDX = lvidx
+        For Each lvi As ListViewItem In lv.SelectedItems
+            selIDX = LVItoIDX(lvi.Tag)
             If selIDX.key.Substring(0, 1) = "2" Then
                 For entry = 0 To index.Count - 1
 
@@ -3631,7 +3614,6 @@ innerLoopExit:
 
     Friend Sub DeleteSetting(ByVal keyname As String, ByVal valuename As String)
         Dim reg As Microsoft.Win32.RegistryKey
-        reg = Microsoft.Win32.Registry.CurrentUser
         reg = CheckRegRoot(keyname)
         If reg.GetValue(valuename) IsNot Nothing Then
             reg.DeleteValue(valuename)

@@ -366,7 +366,6 @@ Public Class TVSeries
 
     Private Sub cmnuRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuRefresh.Click
         Dim apd As APData
-        Dim dlgOpen As System.Windows.Forms.OpenFileDialog = New OpenFileDialog()
         Dim fileName As String
         Dim idx As IDXData
 

@@ -221,7 +221,7 @@ Partial Public Class mainForm
         ' Walking downward adds entries to idxTemp in reverse order, and that is the order the new
         ' index file gets.
         For z = index.Count - 1 To 0 Step -1                                'Move from top to bottom
-          idx = CType(index.Item(z), IDXData)
+          idx = index(z)
           If (idx.status <> IDXStatus.free) Then                            'Skip free areas
             Call CheckAPD(idx, True)
             idx.apd.Write(bwTemp)                                           'Copy
@@ -575,7 +575,7 @@ Partial Public Class mainForm
           If (didx.apd.VirtualTVShow) Then                              'Export each episode of a TV show
             allEpisodes = GetAllEpisodes(didx)                          'Get list of all episodes
             For Each z In allEpisodes
-              idx = CType(index.Item(z), IDXData)
+              idx = index(z)
               CheckAPD(idx, False)                                      'Make sure APD exists (never fail)
               xnMovie = xd.CreateElement("Movie")
               root.AppendChild(xnMovie)

@@ -93,7 +93,6 @@ Partial Public Class mainForm
     Private Sub cmnuRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuRefresh.Click
 
         Dim idx As IDXData
-        Dim fd As New OpenFileDialog
         Dim lvi As ListViewItem
         Dim tag As Object
 

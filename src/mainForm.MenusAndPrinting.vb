@@ -139,7 +139,7 @@ Partial Public Class mainForm
 			' list would show names in the old format.
 			If origDisplayYear <> displayYear Then	'If displayYear changed, update index entries
 				For i = 0 To index.Count - 1
-					entry = CType(index(i), IDXData)
+					entry = index(i)
 					entry.displayName = CreateIDXDisplayName(entry.key)
 					AddIndex(entry, True)	'Update the index
 				Next
@@ -225,8 +225,7 @@ Partial Public Class mainForm
 		Try
 			savedText = Me.Text
 			maxItem = index.Count
-			For Each idx As IDXData In index
-				entry = CType(idx, IDXData)
+			For Each entry In index
 				i += 1
 				' Progress goes in the window title, such as "12 of 340". DoEvents lets the title
 				' repaint during the loop.
@@ -294,7 +293,7 @@ Partial Public Class mainForm
 		' The index is marked dirty so it is rewritten even if no genre needs repair.
 		IDXDirty = True	 'Mark index as dirty (so it gets rewritten, just in case).
 		For entryNum = 0 To index.Count - 1
-			temp = CType(index(entryNum), IDXData)
+			temp = index(entryNum)
 			If temp.status <> IDXStatus.free Then
 				CheckAPD(temp, True)
 				If temp.apd.Genre <> Nothing Then
@@ -362,7 +361,7 @@ Partial Public Class mainForm
 		' printItemCount is a form field, so each PrintPage event resumes at the first item not
 		' yet printed.
 		While (printItemCount < lvMovies.Items.Count)	'give short, long, detailed listing
-			temp = CType(lvMovies.Items(printItemCount).Tag, IDXData)
+			temp = lvMovies.Items(printItemCount).Tag
 			CheckAPD(temp, True)
 			' The count advances before the item is drawn, so an item that overflows the page is
 			' not printed again. printDetailed steps it back only when the cover does not fit.
