@@ -853,17 +853,6 @@ Module [Global]
                     Exit Sub
                 End If
 
-                key = CreateIDXKey(apd)
-                If key = "" Then
-                    Exit Sub
-                End If
-
-                idxEntry = IdxContainsKey(key, True)
-                If idxEntry = -1 Then
-                    LogStatus("File " & fn & " isn't in database.", EventLogEntryType.Information)
-                    Exit Sub
-                End If
-
             Else
                 idxEntry = IdxContainsKey(key)
                 If idxEntry = -1 Then
@@ -3239,23 +3228,6 @@ Module [Global]
                 fileName = mpd.Title
                 Return track
             End If
-        End If
-
-        If mpd.Title <> "" Then
-            track = movieTracks.ItemByName(mpd.Title)
-            If Not track Is Nothing Then
-                movie = True
-                fileName = mpd.Title
-                Return track
-            End If
-
-            track = tvTracks.ItemByName(mpd.Title)
-            If Not track Is Nothing Then
-                movie = False
-                fileName = mpd.Title
-                Return track
-            End If
-            Return Nothing
         End If
 
         Return Nothing

@@ -243,13 +243,6 @@ Public Class TVSeries
                 Me.cmnuOpt1.Text = "Set " & flagLabels(4)
             End If
         End If
-        If flagLabels(4) IsNot Nothing Then
-            If GetCompositeFlag(lvEpisodes, 4, False) = 1 Then
-                Me.cmnuOpt1.Text = "Clear " & flagLabels(4)
-            Else
-                Me.cmnuOpt1.Text = "Set " & flagLabels(4)
-            End If
-        End If
         If flagLabels(5) IsNot Nothing Then
             If GetCompositeFlag(lvEpisodes, 5, False) = 1 Then
                 Me.cmnuOpt2.Text = "Clear " & flagLabels(5)

@@ -611,9 +611,6 @@ Partial Public Class mainForm
 		If flagLabels(4) IsNot Nothing Then
 			If GetCompositeFlag(lvMovies, 4, False) = 1 Then cmnuOpt1.Text = "Clear " & flagLabels(4) Else cmnuOpt1.Text = "Set " & flagLabels(4)
 		End If
-		If flagLabels(4) IsNot Nothing Then
-			If GetCompositeFlag(lvMovies, 4, False) = 1 Then cmnuOpt1.Text = "Clear " & flagLabels(4) Else cmnuOpt1.Text = "Set " & flagLabels(4)
-		End If
 		If flagLabels(5) IsNot Nothing Then
 			If GetCompositeFlag(lvMovies, 5, False) = 1 Then cmnuOpt2.Text = "Clear " & flagLabels(5) Else cmnuOpt2.Text = "Set " & flagLabels(5)
 		End If
