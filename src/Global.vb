@@ -2164,7 +2164,7 @@ Module [Global]
     End Sub
 #End Region
 
-#Region "Open em"
+#Region "OpenStartupFile"
     Friend Sub OpenStartupFile()
 
         Dim mp4FileHandle As IntPtr
@@ -2245,7 +2245,7 @@ Module [Global]
     End Function
 #End Region
 
-#Region "GetFreeSolt"
+#Region "GetFreeSlot"
     Friend Function GetFreeSlot(ByVal len As Integer) As IDXData
         Dim free As IDXData
         Dim idxEntry As Integer
@@ -3096,7 +3096,7 @@ Module [Global]
     End Sub
 #End Region
 
-#Region "ITunesMov"
+#Region "ITunesMove"
     Friend Sub ITunesMove(ByVal fromFN As String, ByVal toFN As String, ByVal mpd As APData)
 
         Dim iTrack As IITTrack

@@ -24,7 +24,7 @@ Partial Public Class mainForm
 
 #End Region
 
-#Region "Methodes"
+#Region "Methods"
     ''' <summary>
     ''' InitializeComponent must run before any control field below is used, because every
     ''' WithEvents field is Nothing until it assigns them.
