@@ -75,35 +75,35 @@ Partial Public Class mainForm
         gr.DrawImage(img3, 0, 0)
 
         Dim img4 As Bitmap
-        Dim strm8 As Stream
-        strm8 = asm.GetManifestResourceStream("MovieLibrary.Opt1.bmp")
-        img4 = New Bitmap(strm8)
-        strm8.Close()
+        Dim strm5 As Stream
+        strm5 = asm.GetManifestResourceStream("MovieLibrary.Opt1.bmp")
+        img4 = New Bitmap(strm5)
+        strm5.Close()
         gr = Me.CreateGraphics()
         gr.DrawImage(img4, 0, 0)
 
         Dim img5 As Bitmap
-        Dim strm9 As Stream
-        strm9 = asm.GetManifestResourceStream("MovieLibrary.Opt2.bmp")
-        img5 = New Bitmap(strm9)
-        strm9.Close()
+        Dim strm6 As Stream
+        strm6 = asm.GetManifestResourceStream("MovieLibrary.Opt2.bmp")
+        img5 = New Bitmap(strm6)
+        strm6.Close()
         gr = Me.CreateGraphics()
         gr.DrawImage(img5, 0, 0)
 
 
         Dim img6 As Bitmap
-        Dim strm10 As Stream
-        strm10 = asm.GetManifestResourceStream("MovieLibrary.Opt3.bmp")
-        img6 = New Bitmap(strm10)
-        strm10.Close()
+        Dim strm7 As Stream
+        strm7 = asm.GetManifestResourceStream("MovieLibrary.Opt3.bmp")
+        img6 = New Bitmap(strm7)
+        strm7.Close()
         gr = Me.CreateGraphics()
         gr.DrawImage(img6, 0, 0)
 
         Dim img7 As Bitmap
-        Dim strm11 As Stream
-        strm11 = asm.GetManifestResourceStream("MovieLibrary.Opt4.bmp")
-        img7 = New Bitmap(strm11)
-        strm11.Close()
+        Dim strm8 As Stream
+        strm8 = asm.GetManifestResourceStream("MovieLibrary.Opt4.bmp")
+        img7 = New Bitmap(strm8)
+        strm8.Close()
         gr = Me.CreateGraphics()
         gr.DrawImage(img7, 0, 0)
 
