@@ -23,7 +23,7 @@ Module [Global]
 
     Friend Const tvShow As String = "TV Show"
 
-    Friend Const ff As Char = Chr(12)
+    Friend Const ff As Char = ControlChars.FormFeed
 
     Friend Const autoiTunesString As String = "AUTOMATICALLY ADD TO ITUNES"
 
@@ -2195,7 +2195,7 @@ Module [Global]
     Friend Function ckData(ByVal s As String) As String
 
         If s <> "" Then
-            If s.ToCharArray()(s.Length - 1) = Chr(0) Then
+            If s.ToCharArray()(s.Length - 1) = ControlChars.NullChar Then
                 Return s.Substring(0, s.Length - 1)
             Else
                 Return s
@@ -2841,7 +2841,7 @@ Module [Global]
 #Region "Safe UTF-8 Getbytes"
     Friend Function SafeUTF8GetBytes(ByVal s As String) As Byte()
         If s Is Nothing Then Return Nothing
-        Return System.Text.Encoding.UTF8.GetBytes(s & ChrW(0))
+        Return System.Text.Encoding.UTF8.GetBytes(s & ControlChars.NullChar)
     End Function
 #End Region
 

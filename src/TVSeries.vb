@@ -108,7 +108,7 @@ Public Class TVSeries
 
                     player.StartInfo.FileName = moviePlayer
                     ' The quotes keep a path with spaces as one argument to the player.
-                    player.StartInfo.Arguments = Chr(34) & idx.apd.Filename & Chr(34)
+                    player.StartInfo.Arguments = ControlChars.Quote & idx.apd.Filename & ControlChars.Quote
                     player.Start()
                 Else
                     LogError("File " & idx.apd.Filename & " does not exist.")

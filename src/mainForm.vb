@@ -17,10 +17,7 @@ Partial Public Class mainForm
     ''' changes the length of every line built from this field.
     ''' </summary>
     Dim sepString As New String("_"c, 150)
-    ''' <summary>
-    ''' Chr(9) is the horizontal tab character, the same value as vbTab and ControlChars.Tab.
-    ''' </summary>
-    Dim tab As Char = Chr(9)
+    Dim tab As Char = ControlChars.Tab
 
 #End Region
 
