@@ -1108,7 +1108,7 @@ Module [Global]
 
         Dim gwp As getWebPage
         Dim newVersion As Single
-        Dim program_version As Single
+        Dim programVersion As Single
         Dim RTFVersion As Integer
         Dim RTFText As String = Nothing
         Dim s As String
@@ -1131,8 +1131,8 @@ Module [Global]
         End If
 
         Try
-            program_version = 2.09
-            gwp = New getWebPage("http://www.cyvetec.com/downloads/MovieLibraryVersion.php?user=" & MyGUID & "&version=" & program_version & "&action=MovieLibraryCheckVersion")
+            programVersion = 2.09
+            gwp = New getWebPage("http://www.cyvetec.com/downloads/MovieLibraryVersion.php?user=" & MyGUID & "&version=" & programVersion & "&action=MovieLibraryCheckVersion")
             If gwp.valid Then
                 While gwp.Read
                     Select Case gwp.tag
@@ -1154,7 +1154,7 @@ Module [Global]
 
             newVersion = RTFVersion / 100
 
-            If newVersion > program_version Then
+            If newVersion > programVersion Then
 
                 Dim d As New dlgCheckForUpdates
                 d.lblVersion.Text = d.lblVersion.Text & newVersion.ToString("N2")
@@ -1165,7 +1165,7 @@ Module [Global]
                     InstallUpdates()
                 End If
             Else
-                LogStatus("Version " & program_version.ToString("N2") & " is current", EventLogEntryType.Information)
+                LogStatus("Version " & programVersion.ToString("N2") & " is current", EventLogEntryType.Information)
             End If
 
             SaveSetting(sectionName, "lastCheck", Date.Now)

@@ -20,7 +20,7 @@ Partial Public Class mainForm
 #Region "Main Form Button Clicks"
 	Private Sub mnuPreferences_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPreferences.Click
 		Dim prefWindow As New Preferences   'Defines and opens a new preferences window as prefWindow
-		Dim orig_allSeasonEpisodes As Boolean = allSeasonEpisodes   'Save original value of allSeasonEpisodes
+		Dim origAllSeasonEpisodes As Boolean = allSeasonEpisodes   'Save original value of allSeasonEpisodes
 		Dim origDisplayYear As Boolean = displayYear
 		Dim i As Integer
 		Dim entry As IDXData
@@ -146,7 +146,7 @@ Partial Public Class mainForm
 			End If
 
 			'Refresh the list if displayYear or allSeasonEpisodes changed
-			If orig_allSeasonEpisodes <> allSeasonEpisodes OrElse origDisplayYear <> displayYear Then
+			If origAllSeasonEpisodes <> allSeasonEpisodes OrElse origDisplayYear <> displayYear Then
 				decoding = True
 				lvMovies.Items.Clear()	'Clear and fill the list
 				FillLV()
