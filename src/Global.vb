@@ -695,6 +695,11 @@ Module [Global]
         End If
 
         CheckAPD(idx, True)
+        ' a season's record is a clone of an episode's: it keeps its own title and episode count
+        If idx.key.StartsWith("2") Then
+            apd.Title = idx.apd.Title
+            apd.TVEpisode = idx.apd.TVEpisode
+        End If
 
         If Not apd.Filename = idx.apd.Filename Then
             idx.apd.Filename = apd.Filename
@@ -1554,7 +1559,6 @@ Module [Global]
                     database(i) = origAPD
                 End If
             Next
-            bwDB.Write(Byte.MinValue)
 
             CreateIDX()
 

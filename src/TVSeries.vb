@@ -401,10 +401,10 @@ Public Class TVSeries
             lvItem = lvEpisodes.SelectedItems.Item(0)
             idx = LVItoIDX(lvItem.Tag)
 
-            ' The new file becomes the record's filename, is refreshed, and is saved as dirty.
+            ' The record takes the new file's name and tags, and is saved as dirty.
             If dlgOpen.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                idx.apd.Filename = dlgOpen.FileName
-                RefreshMovie(idx.apd, idx, True)
+                Dim apd As APData = ReadAP(dlgOpen.FileName)
+                If apd IsNot Nothing Then RefreshMovie(apd, idx, True)
                 idx.status = IDXStatus.dirty
                 AddIndex(idx, True)
 

@@ -267,9 +267,10 @@ Partial Public Class mainForm
     End Sub
 
     Private Sub mnuArchive_Click(sender As System.Object, e As System.EventArgs) Handles mnuArchive.Click
-        ' unattended stays True after the archive finishes. The Run Unattended menu toggles it
-        ' back.
+        ' unattended stays True after the archive finishes. The menu then reads Run Attended and
+        ' toggles it back.
         unattended = True
+        mnuRunUnattended.Text = "Run Attended"
         BackupArchive(archivePath, "archivePath", True)
     End Sub
 

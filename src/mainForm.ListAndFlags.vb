@@ -445,6 +445,8 @@ Partial Public Class mainForm
                         AddIndex(idx2, True)
                     End If
                 ElseIf keyBits(0) = "2" Then
+                    ' its look-up goes too, so a later import of its episodes makes the season anew
+                    byShowIndex.Remove(keyBits(6) & ff & keyBits(7))
                     Dim i As Integer
                     For i = 0 To index.Count - 1
                         ' Every record that IsSeasonEpisode matches to the deleted series is freed

@@ -235,9 +235,8 @@ Partial Public Class mainForm
 				If entry.key.StartsWith("0") AndAlso entry.status <> IDXStatus.free Then
 					CheckAPD(entry, True)   'is file transferred?
 					WriteMLDroidLine(sw, entry)
-					' The cover and apd are dropped after each line is written, so memory does not
-					' grow with the size of the index.
-					entry.apd.Cover = Nothing   'get rid of cover to save memory
+					' The loop's copy of the apd is dropped after each line is written, so memory does
+					' not grow with the size of the index; the index's own apd keeps its cover.
 					entry.apd = Nothing
 				End If
 			Next

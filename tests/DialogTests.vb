@@ -112,7 +112,7 @@ Public Class DialogTests
         FillLV()
         moviePlayer = "true"
         File.Copy(dir & "EPISODE2.M4V", dir & "RENAMED.M4V")
-        File.Copy(dir & "EPISODE10.M4V", dir & "TEN.M4V")
+        File.Copy(dir & "EPISODE9.M4V", dir & "TEN.M4V")
         SelectOnly("Test Show Season 1")
         WhenShown(Of TVSeries)(Sub(t)
                                    Dim pick As Action(Of String) = Sub(episode)
@@ -139,10 +139,10 @@ Public Class DialogTests
             Dim episode As IDXData = index(i)
             If episode.status <> IDXStatus.free AndAlso episode.key.StartsWith("1") Then
                 CheckAPD(episode)
-                files.Add(episode.apd.Filename)
+                files.Add(episode.apd.Filename & " " & episode.apd.Title)
             End If
         Next
-        Assert.Equal({dir & "RENAMED.M4V", dir & "TEN.M4V"}, files.OrderBy(Function(n) n))
+        Assert.Equal({dir & "RENAMED.M4V Episode 2", dir & "TEN.M4V Episode 9"}, files.OrderBy(Function(n) n))
         Assert.DoesNotContain("could not be opened", Status())
     End Sub
 

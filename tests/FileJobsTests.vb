@@ -149,6 +149,7 @@ Public Class FileJobsTests
         Assert.Single(lines)
         Assert.StartsWith("Test Movie" & vbTab & "Ann Actor" & vbTab & "2001" & vbTab & "Drama", lines(0))
         Assert.EndsWith(vbTab & "False" & vbTab & "False" & vbTab & "False" & vbTab & "True" & vbTab & "False" & vbTab & "False" & vbTab & "False" & vbTab & "False", lines(0))
+        Assert.NotNull(LVItoIDX(Entry("Test Movie").Tag).apd.Cover)
 
         MLDroid = True
         AddMovie(Copy("EPISODE10.M4V", dir))

@@ -59,9 +59,14 @@ Public Class ListTests
         FillLV()
         SelectOnly("Test Show Season 1")
         Press(f, Keys.D)
-        Reopen()
         Assert.Equal({"Test Movie"}, Listed())
-        Assert.Equal(1, index.Cast(Of IDXData)().Count(Function(i) i.status <> IDXStatus.free))
+        ' An episode imported after its season was deleted makes the season anew.
+        AddMovie(Copy("EPISODE2.M4V", DBPath))
+        Assert.Equal({"Test Movie", "Test Show Season 1"}, Listed())
+        Assert.Equal(1, SeasonCount())
+        Reopen()
+        Assert.Equal({"Test Movie", "Test Show Season 1"}, Listed().OrderBy(Function(s) s))
+        Assert.Equal(3, index.Cast(Of IDXData)().Count(Function(i) i.status <> IDXStatus.free))
     End Sub
 
     <Fact>
@@ -85,6 +90,14 @@ Public Class ListTests
         f.mnuRunUnattended.PerformClick()
         Assert.False(unattended)
         f.mnuRunUnattended.PerformClick()
+        Assert.True(unattended)
+        Assert.Equal("Run Attended", f.mnuRunUnattended.Text)
+
+        ' Archive leaves the program unattended, and the menu says so.
+        f.mnuRunUnattended.PerformClick()
+        NewDatabase(DBPath & "ARCHIVE.MXA")
+        WhenAsked("Browse For Folder", "Cancel")
+        f.mnuArchive.PerformClick()
         Assert.True(unattended)
         Assert.Equal("Run Attended", f.mnuRunUnattended.Text)
     End Sub
@@ -133,6 +146,12 @@ Public Class ListTests
         f.tbFilename.Text = dir & "RENAMED.M4V"
         Reopen()
         Assert.Equal(dir & "RENAMED.M4V", LVItoIDX(Entry("Test Movie").Tag).apd.Filename)
+
+        ' A season keeps its title and episode count, though its record is a clone of an episode's.
+        SelectOnly("Test Show Season 1")
+        CallPrivate(f, "cmnuRefresh_Click", f, EventArgs.Empty)
+        Assert.Equal("Test Show", LVItoIDX(Entry("Test Show Season 1").Tag).apd.Title)
+        Assert.Equal(3, SeasonCount())
     End Sub
 
     <Fact>

@@ -177,6 +177,21 @@ Public Class StartAndDatabaseTests
         Assert.True(record.ReadAt(brDB, typed.apdOffset))
         Assert.Equal(10, record.TVEpisode)
         Assert.Equal(10.0, record.duration.TotalSeconds)
+
+        ' A second rebuild reads every record written after the first, the typed number included.
+        AddMovie(Copy("NOTAGS.MP4", dir))
+        SaveDatabase()
+        CloseDatabase()
+        File.Delete(dir & "REBUILD.idx")
+        index = New ArrayList
+        asked = Nothing
+        WhenShown(Of ZeroEpisode)(Sub(z)
+                                      asked = z.tbTitle.Text
+                                      z.btnOK.PerformClick()
+                                  End Sub)
+        ReadDatabase()
+        Assert.Null(asked)
+        Assert.Equal(3, Listed().Count)
     End Sub
 
     <Fact>
