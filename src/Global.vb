@@ -518,7 +518,8 @@ Module [Global]
         idx.apd.WriteAtEnd(bwDB)
 
         Try
-            idx.apdLength = bwDB.BaseStream.Position - idx.apd.offset
+            ' the trailing byte that WriteAtEnd leaves belongs to the next record
+            idx.apdLength = bwDB.BaseStream.Position - idx.apd.offset - 1
         Catch e As ObjectDisposedException
             Exit Sub
         End Try

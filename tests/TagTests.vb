@@ -59,6 +59,18 @@ Public Class TagTests
             records.Add(record.Title & " " & record.TVEpisode)
         Next
         Assert.Equal({"Episode 2 2", "Episode 9 9"}, records.OrderBy(Function(r) r))
+
+        ' An import records its record's own length, so a record grown by a byte moves rather than
+        ' overwrite the season's record after it.
+        Dim grown As IDXData = index(0)
+        CheckAPD(grown, True)
+        grown.apd.Filename &= "X"
+        grown.status = IDXStatus.dirty
+        index(0) = grown
+        Reopen()
+        season = index(GetVirtTVShowIndex("Test Show", "1"))
+        CheckAPD(season)
+        Assert.Equal("Test Show", season.apd.Title)
     End Sub
 
 End Class
