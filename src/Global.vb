@@ -1402,10 +1402,8 @@ Module [Global]
                         oldidx.status = IDXStatus.free
                         oldidx.key = UpdateIDXKey(oldidx)
                         AddIndex(oldidx, True)
-                        AddIndex(idx)
-                    Else
-                        AddIndex(idx)
                     End If
+                    AddIndex(idx)
 
                     ar = idx.key.Split(ff)
                     If ar(0) = "1" Then

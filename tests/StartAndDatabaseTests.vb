@@ -157,11 +157,12 @@ Public Class StartAndDatabaseTests
         File.Delete(dir & "REBUILD.idx")
         index = New ArrayList
         Dim asked As String = Nothing
-        WhenShown(Of ZeroEpisode)(Sub(z)
-                                      asked = z.tbTitle.Text
-                                      z.tbEpisode.Text = "10"
-                                      z.btnOK.PerformClick()
-                                  End Sub)
+        Dim answer As Action(Of ZeroEpisode) = Sub(z)
+                                                   asked = z.tbTitle.Text
+                                                   z.tbEpisode.Text = "10"
+                                                   z.btnOK.PerformClick()
+                                               End Sub
+        WhenShown(answer)
 
         ReadDatabase()
 
@@ -185,10 +186,7 @@ Public Class StartAndDatabaseTests
         File.Delete(dir & "REBUILD.idx")
         index = New ArrayList
         asked = Nothing
-        WhenShown(Of ZeroEpisode)(Sub(z)
-                                      asked = z.tbTitle.Text
-                                      z.btnOK.PerformClick()
-                                  End Sub)
+        WhenShown(answer)
         ReadDatabase()
         Assert.Null(asked)
         Assert.Equal(3, Listed().Count)
