@@ -50,6 +50,10 @@ Partial Public Class APData
     Try
       SyncLock [Global].syncAPD
 
+        ' End bytes before a record fill the rest of a slot that a shorter record was written into.
+        While br.PeekChar() = FieldNumber.EndOfFile
+          br.ReadByte()
+        End While
         ' The start position is recorded so ReadAt can return to this record later.
         offset = br.BaseStream.Position
         ' The loop runs until FieldRead returns False.
@@ -89,8 +93,17 @@ Partial Public Class APData
   Friend Sub WriteAt(ByVal bw As IO.BinaryWriter, ByVal o As Long)
     SyncLock [Global].syncAPDPos
       Try
+        ' The record that the slot holds now ends where reading it stops.
+        bw.BaseStream.Seek(o, IO.SeekOrigin.Begin)
+        Dim held As New APData
+        held.Read(New IO.BinaryReader(bw.BaseStream))
+        Dim heldEnd As Long = bw.BaseStream.Position
         bw.BaseStream.Seek(o, IO.SeekOrigin.Begin)
         Write(bw)
+        ' End bytes fill the rest of it, so no bytes of that record are left to read.
+        While bw.BaseStream.Position < heldEnd
+          bw.Write(FieldNumber.EndOfFile)
+        End While
       Catch ex0 As ObjectDisposedException
         Return
       End Try

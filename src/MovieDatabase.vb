@@ -39,15 +39,16 @@ Friend Class MovieDatabase
     End Function
 
     ''' <summary>
-    ''' The index of the first record equal to apd (same title and date), or with virtualShow the
-    ''' index of the season entry of apd's show and season; -1 when there is none.
+    ''' The index of the first live record equal to apd (same title and date; flags 255 marks a
+    ''' deleted one), or with virtualShow the index of the season entry of apd's show and season;
+    ''' -1 when there is none.
     ''' </summary>
     Public Function Contains(ByVal apd As APData, Optional ByVal virtualShow As Boolean = False) As Integer
         For i As Integer = 0 To records.Count - 1
             Dim r As APData = records(i)
             If virtualShow Then
                 If r.VirtualTVShow AndAlso r.TVShow = apd.TVShow AndAlso r.TVSeason = apd.TVSeason Then Return i
-            ElseIf r = apd Then
+            ElseIf r = apd AndAlso r.flags <> 255 Then
                 Return i
             End If
         Next

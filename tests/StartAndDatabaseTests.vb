@@ -179,17 +179,29 @@ Public Class StartAndDatabaseTests
         Assert.Equal(10, record.TVEpisode)
         Assert.Equal(10.0, record.duration.TotalSeconds)
 
-        ' A second rebuild reads every record written after the first, the typed number included.
+        ' A second rebuild reads every record written after the first, the typed number included,
+        ' and those after a record that was rewritten shorter in place.
+        Reopen()
         AddMovie(Copy("NOTAGS.MP4", dir))
-        SaveDatabase()
-        CloseDatabase()
-        File.Delete(dir & "REBUILD.idx")
-        index = New ArrayList
+        SelectOnly("Test Movie")
+        MainWindow().tbFilename.Text = dir & "M.M4V"
+        Dim rebuild As Action = Sub()
+                                    SaveDatabase()
+                                    CloseDatabase()
+                                    File.Delete(dir & "REBUILD.idx")
+                                    index = New ArrayList
+                                    ReadDatabase()
+                                End Sub
         asked = Nothing
         WhenShown(answer)
-        ReadDatabase()
+        rebuild()
         Assert.Null(asked)
         Assert.Equal(3, Listed().Count)
+
+        ' A third rebuild meets a third copy of a moved record and still lists it once.
+        rebuild()
+        Assert.Equal(3, Listed().Count)
+        Assert.Equal(3, Listed().Distinct().Count())
     End Sub
 
     <Fact>
