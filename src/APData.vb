@@ -94,9 +94,8 @@ Partial Public Class APData
     SyncLock [Global].syncAPDPos
       Try
         ' The record that the slot holds now ends where reading it stops.
-        bw.BaseStream.Seek(o, IO.SeekOrigin.Begin)
         Dim held As New APData
-        held.Read(New IO.BinaryReader(bw.BaseStream))
+        held.ReadAt(New IO.BinaryReader(bw.BaseStream), o)
         Dim heldEnd As Long = bw.BaseStream.Position
         bw.BaseStream.Seek(o, IO.SeekOrigin.Begin)
         Write(bw)
