@@ -99,8 +99,9 @@ Partial Public Class APData
         Dim heldEnd As Long = bw.BaseStream.Position
         bw.BaseStream.Seek(o, IO.SeekOrigin.Begin)
         Write(bw)
-        ' End bytes fill the rest of it, so no bytes of that record are left to read.
-        While bw.BaseStream.Position < heldEnd
+        ' End bytes fill the rest of it, so no bytes of that record are left to read. A record that
+        ' Write refused wrote nothing and leaves the slot as it was.
+        While bw.BaseStream.Position > o AndAlso bw.BaseStream.Position < heldEnd
           bw.Write(FieldNumber.EndOfFile)
         End While
       Catch ex0 As ObjectDisposedException

@@ -1516,6 +1516,8 @@ Module [Global]
                             database.RemoveAt(movieIndex)
                             oapd.flags = 255
                             database.Add(oapd)
+                            ' the older copy no longer counts in its season
+                            If oapd.Kind = tvShow Then database(database.Contains(oapd, True)).TVEpisode -= 1
                         End If
                     ElseIf origAPD.TVEpisode = 0 Then
                         ' the season's own record: its entry is made again from the episodes

@@ -153,7 +153,10 @@ Partial Public Class mainForm
                     IDXDirty = True
                     ' The record takes its metadata from whichever file the user picks. The file
                     ' need not match the record's old name.
-                    idx.apd = ReadAP(fd.FileName)
+                    Dim apd As APData = ReadAP(fd.FileName)
+                    ' A file that cannot be opened leaves the entry as it was.
+                    If apd Is Nothing Then Exit Sub
+                    idx.apd = apd
                     idx.status = IDXStatus.dirty
 
                     RefreshMovie(idx.apd, idx, True)

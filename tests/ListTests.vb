@@ -142,6 +142,10 @@ Public Class ListTests
         WhenAsked("Open Movie File", "Open", dir & "OTHER.M4V")
         CallPrivate(f, "cmnuRefreshFile_Click", f, EventArgs.Empty)
         Assert.Equal(dir & "OTHER.M4V", LVItoIDX(Entry("Test Movie").Tag).apd.Filename)
+        ' A file that is no movie leaves the entry as it was.
+        WhenAsked("Open Movie File", "Open", Copy("NOTMOVIE.MP4", dir))
+        CallPrivate(f, "cmnuRefreshFile_Click", f, EventArgs.Empty)
+        Assert.Equal(dir & "OTHER.M4V", LVItoIDX(Entry("Test Movie").Tag).apd.Filename)
 
         f.tbFilename.Text = dir & "RENAMED.M4V"
         Reopen()
@@ -152,6 +156,21 @@ Public Class ListTests
         CallPrivate(f, "cmnuRefresh_Click", f, EventArgs.Empty)
         Assert.Equal("Test Show", LVItoIDX(Entry("Test Show Season 1").Tag).apd.Title)
         Assert.Equal(3, SeasonCount())
+
+        ' Save refuses an entry whose title Strip Parens leaves empty on Refresh, and leaves its
+        ' record, and the one after it, as they were.
+        AddMovie(Copy("REC.M4V", dir))
+        AddMovie(Copy("NOTAGS.MP4", dir))
+        SaveDatabase()
+        stripParens = True
+        SelectOnly("[REC]")
+        CallPrivate(f, "cmnuRefresh_Click", f, EventArgs.Empty)
+        Reopen()
+        Assert.Equal({"[REC]", dir & "NOTAGS"}, Listed().Where(Function(t) Not t.StartsWith("Test")).Select(Function(t)
+            Dim record As New APData
+            record.ReadAt(brDB, LVItoIDX(Entry(t).Tag).apdOffset)
+            Return record.Title
+        End Function))
     End Sub
 
     <Fact>

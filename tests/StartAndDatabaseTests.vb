@@ -151,6 +151,7 @@ Public Class StartAndDatabaseTests
         Dim zero As APData = ReadAP(Copy("EPISODE10.M4V", dir))
         zero.TVEpisode = 0
         zero.Title = "Episode 0"
+        zero.Cover = New Bitmap(8, 6)
         zero.WriteAtEnd(bwDB)
         SaveDatabase()
         CloseDatabase()
@@ -198,10 +199,12 @@ Public Class StartAndDatabaseTests
         Assert.Null(asked)
         Assert.Equal(3, Listed().Count)
 
-        ' A third rebuild meets a third copy of a moved record and still lists it once.
+        ' A third rebuild meets a third copy of a moved record and still lists it once, and an
+        ' episode with a cover, moved by each Save after a rebuild, counts once in its season.
         rebuild()
         Assert.Equal(3, Listed().Count)
         Assert.Equal(3, Listed().Distinct().Count())
+        Assert.Equal(3, SeasonCount())
     End Sub
 
     <Fact>

@@ -20,6 +20,7 @@ for e in 2 9 10; do
     --TVShowName "Test Show" --TVSeasonNum 1 --TVEpisodeNum $e --TVEpisode "S1E$e" --TVNetwork TestNet \
     --contentRating TV-PG --description "Episode $e." >/dev/null
 done
+AtomicParsley "$t/base.mp4" -o REC.M4V --title "[REC]" >/dev/null
 cp "$t/base.mp4" NOTAGS.MP4
 echo "This is no movie." > NOTMOVIE.MP4
 rm -rf "$t"
