@@ -1506,6 +1506,12 @@ Module [Global]
                 SetText("Reading " & movieIndex)
                 Application.DoEvents()
 
+                ' a season's own record, before or after its episodes: its entry is made again from them
+                If origAPD.Kind = tvShow AndAlso origAPD.TVEpisode = 0 AndAlso origAPD.Title = origAPD.TVShow Then
+                    origAPD = New APData
+                    Continue While
+                End If
+
                 movieIndex = database.Contains(origAPD)
                 If movieIndex <> -1 Then
                     If Not database(movieIndex).VirtualTVShow Then

@@ -96,7 +96,7 @@ Public Class TVSeries
 
         ' Nothing happens with no player set or with more than one item selected. A missing file
         ' is logged rather than raised.
-        If lvEpisodes.SelectedItems.Count = 1 AndAlso moviePlayer IsNot Nothing Then
+        If lvEpisodes.SelectedItems.Count = 1 AndAlso moviePlayer <> "" Then
             Dim lvItem As ListViewItem
             lvItem = lvEpisodes.SelectedItems.Item(0)
             idx = LVItoIDX(lvItem.Tag)

@@ -212,6 +212,11 @@ Partial Public Class mainForm
 
         topath = topath & Path.GetFileName(idx.apd.Filename)
 
+        If Path.GetFullPath(topath) = Path.GetFullPath(frompath) Then
+            LogStatus("File " & topath & " is the file itself, skipped.", EventLogEntryType.Information)
+            Return
+        End If
+
         If File.Exists(topath) Then
             ' overwrite: 0 asks, 1 replaces without asking, 2 skips. Any other value logs and
             ' skips.
@@ -526,7 +531,7 @@ Partial Public Class mainForm
 
     Private Sub lvMovies_Doubleclick(ByVal Sender As Object, ByVal e As EventArgs) Handles lvMovies.DoubleClick
 
-        If lvMovies.SelectedItems.Count <> 1 OrElse moviePlayer Is Nothing Then Return
+        If lvMovies.SelectedItems.Count <> 1 Then Return
         Dim lvi As ListViewItem
         Dim idx As IDXData
         Dim p As Process
@@ -571,7 +576,7 @@ Partial Public Class mainForm
             lvMovies.SelectedItems(0).ImageIndex = GetImageIndex(idx.flags)
             lvMovies.Invalidate(lvMovies.SelectedItems(0).Bounds)
 
-        ElseIf idx.apd.Filename IsNot Nothing Then
+        ElseIf idx.apd.Filename IsNot Nothing AndAlso moviePlayer <> "" Then
             If File.Exists(idx.apd.Filename) Then
                 p = New Process
                 p.StartInfo.FileName = moviePlayer

@@ -86,11 +86,16 @@ Public Class DialogTests
         Dim f As mainForm = Library()
         allSeasonEpisodes = False
         FillLV()
-        moviePlayer = "true"
+        ' The season opens with no player set, and a double-click on an episode then plays nothing.
+        moviePlayer = Nothing
         SelectOnly("Test Show Season 1")
         Dim episodes As List(Of String) = Nothing
+        Dim played As Exception = Nothing
         WhenShown(Of TVSeries)(Sub(t)
                                    episodes = t.lvEpisodes.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text.Trim()).ToList()
+                                   t.lvEpisodes.Items(0).Selected = True
+                                   moviePlayer = ""
+                                   played = Record.Exception(Sub() t.lvEpisodes_Doubleclick(t.lvEpisodes, EventArgs.Empty))
                                    For Each i As ListViewItem In t.lvEpisodes.Items
                                        i.Selected = True
                                    Next
@@ -101,6 +106,7 @@ Public Class DialogTests
         CallPrivate(f, "lvMovies_Doubleclick", f.lvMovies, EventArgs.Empty)
 
         Assert.Equal({"Test Show Season 1 Episode 2", "Test Show Season 1 Episode 9", "Test Show Season 1 Episode 10"}, episodes)
+        Assert.Null(played)
         Assert.Equal(1, CInt(CType(Entry("Test Show Season 1").Tag, IDXData).flags))
     End Sub
 

@@ -80,6 +80,10 @@ Public Class FileJobsTests
         overwrite = 1
         CallPrivate(f, "BackupFile", movie, dir & "BACKUP\", False)
         Assert.Equal(New FileInfo(dir & "MOVIE.M4V").Length, New FileInfo(target).Length)
+        ' A target that is the file itself is left as it is.
+        CallPrivate(f, "BackupFile", movie, dir, False)
+        Assert.Equal(New FileInfo(target).Length, New FileInfo(dir & "MOVIE.M4V").Length)
+        Assert.Contains("is the file itself", Status())
 
         autoITunes = True
         CallPrivate(f, "BackupFile", movie, dir & "BACKUP\", False)

@@ -108,9 +108,12 @@ Public Class ListTests
         Dim player As String = DBPath & "PLAY.SH"
         File.WriteAllText(player, "#!/bin/sh" & vbLf & "echo ""$1"" > " & DBPath & "PLAYED" & vbLf)
         Diagnostics.Process.Start("chmod", "+x " & player).WaitForExit()
-        moviePlayer = player
         Try
             SelectOnly("Test Movie")
+            ' With no player set, as a new profile reads it, nothing is played.
+            moviePlayer = ""
+            CallPrivate(f, "lvMovies_Doubleclick", f.lvMovies, EventArgs.Empty)
+            moviePlayer = player
             CallPrivate(f, "lvMovies_Doubleclick", f.lvMovies, EventArgs.Empty)
             Dim waited As Integer = 0
             While Not File.Exists(DBPath & "PLAYED") AndAlso waited < 100

@@ -245,6 +245,16 @@ Public Class StartAndDatabaseTests
         f.lvMovies_SelectedIndexChanged(Nothing, Nothing)
         Assert.Equal("Test Show", f.tbShow.Text)
 
+        ' A rebuild passes over the season's own record, which Compact wrote before its only episode.
+        Dim rebuilding As Boolean = True
+        WhenShown(Of ZeroEpisode)(Sub(z) z.Close(), Function(z) rebuilding)
+        CloseDatabase()
+        File.Delete(IDXName)
+        index = New ArrayList
+        ReadDatabase()
+        rebuilding = False
+        Assert.Equal(1, SeasonCount())
+
         ' When the database cannot be renamed, its index is left as it was.
         File.Delete(dir & "COMPACT.MXA.old")
         Directory.CreateDirectory(dir & "COMPACT.MXA.old")
